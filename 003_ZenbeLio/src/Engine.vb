@@ -74,6 +74,13 @@ Public Class Engine
     End Function
 
     ''' <summary>
+    ''' The engines read the text a character at a time; the character's code is looked up.
+    ''' </summary>
+    Public Function getUnicode(ByVal character As Char) As UnicodeWithType
+        Return getUnicode(AscW(character))
+    End Function
+
+    ''' <summary>
     ''' Reads until a line trimmed to the author line is found. If none is found, the file is
     ''' rejected.
     ''' </summary>
