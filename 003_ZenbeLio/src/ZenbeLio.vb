@@ -28,6 +28,7 @@ Public Class ConversionController
     Private BattSiemFile As String
     Private apsaraFile As String
     Private vorleakFile As String
+    Public iPos As Integer
 
     ''' <summary>
     ''' Items are rendered in order into a core buffer and a vowel buffer; each time one cannot

@@ -1,7 +1,7 @@
 Imports Microsoft.Office.Interop.Publisher
 Imports ZenbeLio
 
-Module Component
+Partial Module Component
     Public myPublisher As Microsoft.Office.Interop.Publisher.Application
     Public myDocument As Microsoft.Office.Interop.Publisher.Document
 
@@ -201,14 +201,12 @@ Module Component
             For i = 1 To parGroup.Count
                 If parGroup.Item(i).Type = 6 Then
                     Dim ocject As Object
-                    ocject = parGroup.Item(i)
+                    ocject = parGroup.Item(i).GroupItems
                     ConvertRecus(ocject)
-                    parGroup.Item(i) = ocject
                 Else
                     Dim objShape As Shape
                     objShape = parGroup.Item(i)
                     ConvertInShape(objShape)
-                    parGroup.Item(i) = objShape
                 End If
             Next
         Catch ex As Exception
@@ -379,9 +377,8 @@ Module Component
                             ' Setting Times New Roman on the CR means a rescan never starts a run
                             ' there.
                             parText.Characters(iChars, 1).Font.Name = "Times New Roman"
-                            ' Returns one fewer. Starting at 3 with a CR at 7 gives 3, covering
-                            ' characters 3 to 5.
-                            Return iChars - parIndexFrom - 1
+                            ' Starting at 3 with a CR at 7 gives 4, covering characters 3 to 6.
+                            Return iChars - parIndexFrom
                         End If
 
                     End With
@@ -410,7 +407,7 @@ Module Component
 
                         If .Text = vbCr OrElse .Text = vbTab Then
                             parText.Characters(iChars, 1).Font.Name = "Times New Roman"
-                            Return iChars - parIndexFrom - 1
+                            Return iChars - parIndexFrom
                         End If
 
                     End With
@@ -438,7 +435,7 @@ Module Component
 
                         If .Text = vbCr OrElse .Text = vbTab Then 'Enter Key
                             parText.Characters(iChars, 1).Font.Name = "Times New Roman"
-                            Return iChars - parIndexFrom - 1
+                            Return iChars - parIndexFrom
                         End If
                     End With
                     iChars += 1

@@ -1,0 +1,97 @@
+Imports System.IO
+Imports System.Xml.Linq
+Imports Xunit
+Imports PublisherAutomation
+Imports Pub = Microsoft.Office.Interop.Publisher
+
+Public Class ComponentTests
+    Private folder As String = Path.Combine(Path.GetTempPath(), "PublisherAutomation006." & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        IO.Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory)
+        Directory.CreateDirectory(folder)
+    End Sub
+
+    ' Writes a stand-in document holding xml and opens it in a new stand-in Publisher.
+    Private Function Open(ByVal xml As String) As Pub.Document
+        Dim file As String = Path.Combine(folder, Guid.NewGuid().ToString("N") & ".pub")
+        IO.File.WriteAllText(file, "<publication>" & xml & "</publication>")
+        Component.myPublisher = New Pub.ApplicationClass()
+        Return Component.myPublisher.Open(file, False, -1, 1)
+    End Function
+
+    ' The text of a text box holding these runs.
+    Private Function Range(ByVal runs As String) As Pub.TextRange
+        Return Open("<page><textbox>" & runs & "</textbox></page>").Pages(1).Shapes(1).TextFrame.TextRange
+    End Function
+
+    <Fact>
+    Public Sub ConvertsDocumentIntoUnicodeCopy()
+        Dim said As String = Nothing
+        Dim form As New Automation()
+        Dim t As New Timer()
+        t.Interval = 200
+        AddHandler t.Tick, Sub()
+                               For Each box As Form In Application.OpenForms
+                                   If box.GetType().Name = "MessageBoxForm" Then
+                                       said = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                       box.Close()
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        Dim limon As String = "<run font=""Limon S1"" size=""20"">eKa</run>"
+        Component.myDocument = Open("<masterpage><header>" & limon & "<run font=""Arial""> 1</run></header></masterpage>" &
+            "<page><textbox>" & limon & "</textbox><group><group><textbox>" & limon & "</textbox></group></group>" &
+            "<table><row><cell>" & limon & "</cell></row></table><wordart font=""Limon S1"">eKa</wordart></page>")
+        Dim copy As String = Path.Combine(folder, "copy(Unicode).pub")
+        Component.ConvertToUnicode = New ZenbeLio.ConversionController()
+        Component.myDocument.SaveAs(copy, 1, -1)
+        t.Start()
+        Component.Convert(form)
+        t.Stop()
+        Component.myDocument.Save()
+
+        Assert.Equal("The process has been successfully completed.", said)
+        Dim root As XElement = XElement.Load(copy)
+        Dim goh As String = ChrW(&H1782) & ChrW(&H17C4)
+        ' The master header, the text box, the text box in the nested group and the table cell.
+        Dim runs = From e In root.Descendants() Where {"header", "textbox", "cell"}.Contains(e.Name.LocalName)
+                   Select r = e.Element("run") Select r.Value & "|" & r.Attribute("font").Value & "|" & r.Attribute("size").Value
+        Assert.Equal(Enumerable.Repeat(goh & "|Khmer Chrieng1|10", 4), runs)
+        Assert.Equal({goh, "Khmer Chrieng1"}, {root.Element("page").Element("wordart").Value, root.Element("page").Element("wordart").Attribute("font").Value})
+    End Sub
+
+    <Theory>
+    <InlineData("<run font=""Limon S1"">ka</run><run font=""Limon F1"">K</run>", 2)>
+    <InlineData("<run font=""Limon S1"">ka</run><run font=""Limon S1"" color=""255"">K</run>", 2)>
+    <InlineData("<run font=""Limon S1"">ka&#xD;K</run>", 2)>
+    <InlineData("<run font=""Limon S1"">kaK</run>", 3)>
+    Public Sub SLengthEndsRunAtFontColourOrCarriageReturn(ByVal runs As String, ByVal expected As Integer)
+        Dim text As Pub.TextRange = Range(runs)
+        Assert.Equal(expected, Component.SLength(text, 1))
+        ' A carriage return that ends a run is set in Times New Roman, so no later run starts there.
+        If text.Text.Contains(vbCr) Then Assert.Equal("Times New Roman", text.Characters(3, 1).Font.Name)
+    End Sub
+
+    <Theory>
+    <InlineData("FK1", 12)>
+    <InlineData("Limon S1", 10)>
+    <InlineData("ABC-TEXT", 12)>
+    <InlineData("Arial", 20)>
+    Public Sub GenerateFontSizeScalesByLegacyFont(ByVal font As String, ByVal expected As Single)
+        Assert.Equal(expected, Component.generateFontSize(Range("<run font=""" & font & """ size=""20"">ka</run>")))
+    End Sub
+
+    <Theory>
+    <InlineData("FK2", True)>
+    <InlineData("Limon S1", True)>
+    <InlineData("Khek Mool", True)>
+    <InlineData("ABCTEXT1", True)>
+    <InlineData("Arial", False)>
+    <InlineData("ABC", False)>
+    <InlineData(Nothing, False)>
+    Public Sub IfKhmerfontKnowsLegacyFonts(ByVal font As String, ByVal expected As Boolean)
+        Assert.Equal(expected, Component.ifKhmerfont(font))
+    End Sub
+End Class
