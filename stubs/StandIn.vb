@@ -1,6 +1,7 @@
 ' Office stand-in, shared parts: the running application that GetObject attaches to, and the
 ' formatted text that every host's documents hold. Office itself can't be had here; this is a
-' plain replacement written from the callers in this project.
+' plain replacement written from the callers in this project. Beside it, Shell for the add-in:
+' the VB runtime's fails here on the Windows path the add-in builds.
 Imports System.Xml
 Imports System.Xml.Linq
 
@@ -29,6 +30,16 @@ Public Module RunningOffice
             End SyncLock
         End If
         Return Microsoft.VisualBasic.Interaction.GetObject(PathName, [Class])
+    End Function
+End Module
+
+''' <summary>
+''' Preferred by the compiler over Interaction.Shell: Mono starts a program only by a path with
+''' the system's separators, so the add-in's backslash path is handed on with them.
+''' </summary>
+Public Module ShellOnMono
+    Public Function Shell(ByVal PathName As String, Optional ByVal Style As AppWinStyle = AppWinStyle.MinimizedFocus, Optional ByVal Wait As Boolean = False, Optional ByVal Timeout As Integer = -1) As Integer
+        Return Microsoft.VisualBasic.Interaction.Shell(PathName.Replace("\"c, IO.Path.DirectorySeparatorChar), Style, Wait, Timeout)
     End Function
 End Module
 

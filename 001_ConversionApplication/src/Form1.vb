@@ -29,7 +29,7 @@ Public Class Form1
         Try
             ' The engine objects are built before the form exists. If either constructor fails,
             ' the process ends before any window is shown.
-            input = New ZenbeLio.FormatString("", "limon S1")
+            input = New ZenbeLio.FormatString("", "Limon S1")
             cc = New ZenbeLio.ConversionController()
         Catch ex As Exception
             MsgBox(ex.Message + ControlChars.NewLine + "Exception Source : " + ex.Source, MsgBoxStyle.Critical, "Northwind Language Lab")

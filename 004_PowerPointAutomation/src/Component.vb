@@ -157,7 +157,7 @@ Module Component
     Public Function SLength(ByVal pTextRange As PowerPoint.TextRange, ByVal pIndexFrom As Integer) As Integer
         If terminator Then Exit Function
         ' A break at the start counts as a one-character run so the caller steps past it.
-        If (pTextRange.Characters(pIndexFrom, 1).Text = vbCrLf Or pTextRange.Characters(pIndexFrom, 1).Text = vbTab) Then Return 1 'cariage return'
+        If (pTextRange.Characters(pIndexFrom, 1).Text = vbCr Or pTextRange.Characters(pIndexFrom, 1).Text = vbTab) Then Return 1 'cariage return'
         Dim _to As Integer
         Dim _pFontName, _toFontName As String, _pFontColor As Integer
         Dim _pFontBand(5) As Microsoft.Office.Core.MsoTriState
@@ -179,7 +179,7 @@ Module Component
                 _toFontName = generateFontName(pTextRange.Characters(_to, 1).Font.Name)
                 For _to = pIndexFrom + 1 To pTextRange.Length
                     With pTextRange.Characters(_to, 1)
-                        If .Text = vbCrLf Or .Text = vbTab Then Return _to - pIndexFrom ' cariage return'
+                        If .Text = vbCr Or .Text = vbTab Then Return _to - pIndexFrom ' cariage return'
                         If generateFontName(.Font.Name) <> _toFontName Then Return _to - pIndexFrom
                         If Left(.Font.Name, 5) <> "Limon" Then Return _to - pIndexFrom
                         If .Font.Color.RGB <> _pFontColor Or .Font.Bold <> _pFontBand(0) Or .Font.Italic <> _pFontBand(1) Or .Font.Underline <> _pFontBand(2) Or .Font.Superscript <> _pFontBand(3) Or .Font.Subscript <> _pFontBand(4) Then Return _to - pIndexFrom
@@ -192,7 +192,7 @@ Module Component
                 _toFontName = generateFontName(pTextRange.Characters(_to, 1).Font.Name)
                 For _to = pIndexFrom + 1 To pTextRange.Length
                     With pTextRange.Characters(_to, 1)
-                        If .Text = vbCrLf Or .Text = vbTab Then Return _to - pIndexFrom ' cariage return'
+                        If .Text = vbCr Or .Text = vbTab Then Return _to - pIndexFrom ' cariage return'
                         If generateFontName(.Font.Name) <> _toFontName Then Return _to - pIndexFrom
                         If Left(.Font.Name, 3) <> "ABC" Then Return _to - pIndexFrom
                         If .Font.Color.RGB <> _pFontColor Or .Font.Bold <> _pFontBand(0) Or .Font.Italic <> _pFontBand(1) Or .Font.Underline <> _pFontBand(2) Or .Font.Superscript <> _pFontBand(3) Or .Font.Subscript <> _pFontBand(4) Then Return _to - pIndexFrom
@@ -205,7 +205,7 @@ Module Component
                 _toFontName = generateFontName(pTextRange.Characters(_to, 1).Font.Name)
                 For _to = pIndexFrom + 1 To pTextRange.Length
                     With pTextRange.Characters(_to, 1)
-                        If .Text = vbCrLf Or .Text = vbTab Then Return _to - pIndexFrom ' cariage return'
+                        If .Text = vbCr Or .Text = vbTab Then Return _to - pIndexFrom ' cariage return'
                         If generateFontName(.Font.Name) <> _toFontName Then Return _to - pIndexFrom
                         If Left(.Font.Name, 5) <> "Khek " Then Return _to - pIndexFrom
                         If .Font.Color.RGB <> _pFontColor Or .Font.Bold <> _pFontBand(0) Or .Font.Italic <> _pFontBand(1) Or .Font.Underline <> _pFontBand(2) Or .Font.Superscript <> _pFontBand(3) Or .Font.Subscript <> _pFontBand(4) Then Return _to - pIndexFrom

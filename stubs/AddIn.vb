@@ -1,0 +1,274 @@
+' Office stand-in for the add-in (007_KhmerConversion): the add-in interface an Office host calls
+' (Extensibility), the command bars every host shows (Microsoft.Office.Core), and the Word, Excel
+' and PowerPoint applications the add-in tells apart (Microsoft.Office.Interop.*). Office itself
+' can't be had here; this is a plain replacement written from the add-in's calls.
+
+Namespace Extensibility
+    Public Enum ext_ConnectMode
+        ext_cm_AfterStartup = 0
+        ext_cm_Startup = 1
+    End Enum
+
+    Public Enum ext_DisconnectMode
+        ext_dm_HostShutdown = 0
+    End Enum
+
+    ''' <summary>What a host calls on an add-in while it loads, runs and closes.</summary>
+    Public Interface IDTExtensibility2
+        Sub OnConnection(ByVal Application As Object, ByVal ConnectMode As ext_ConnectMode, ByVal AddInInst As Object, ByRef custom As Array)
+        Sub OnDisconnection(ByVal RemoveMode As ext_DisconnectMode, ByRef custom As Array)
+        Sub OnAddInsUpdate(ByRef custom As Array)
+        Sub OnStartupComplete(ByRef custom As Array)
+        Sub OnBeginShutdown(ByRef custom As Array)
+    End Interface
+End Namespace
+
+Namespace Microsoft.Office.Core
+    Public Enum MsoControlType
+        msoControlButton = 1
+        msoControlPopup = 10
+    End Enum
+
+    Public Enum MsoButtonStyle
+        msoButtonCaption = 2
+    End Enum
+
+    ''' <summary>A host's command bars, found by name.</summary>
+    Public Class CommandBars
+        Private ReadOnly bars As New List(Of CommandBar)
+
+        Friend Sub New()
+            Dim standard As New CommandBar("Standard")
+            For Each caption As String In New String() {"&New", "&Open", "&Save", "&Print"}
+                standard.Controls.Add(MsoControlType.msoControlButton).Caption = caption
+            Next
+            Dim menus As New CommandBar("Menu Bar")
+            For Each caption As String In New String() {"&File", "&Edit", "&View", "&Insert", "F&ormat", "&Tools", "&Window", "&Help"}
+                menus.Controls.Add(MsoControlType.msoControlPopup).Caption = caption
+            Next
+            bars.Add(standard)
+            bars.Add(menus)
+        End Sub
+
+        ''' <summary>A bar by its name or its 1-based position.</summary>
+        Default Public ReadOnly Property Item(ByVal Index As Object) As CommandBar
+            Get
+                If TypeOf Index Is String Then
+                    For Each bar As CommandBar In bars
+                        If String.Equals(bar.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return bar
+                    Next
+                    Throw New ArgumentException("No command bar named " & CStr(Index) & ".")
+                End If
+                Return bars(CInt(Index) - 1)
+            End Get
+        End Property
+    End Class
+
+    Public Class CommandBar
+        Public ReadOnly Name As String
+        Private ReadOnly items As CommandBarControls
+
+        Friend Sub New(ByVal name As String)
+            Me.Name = name
+            items = New CommandBarControls()
+        End Sub
+
+        Public ReadOnly Property Controls() As CommandBarControls
+            Get
+                Return items
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The first control that fits every criterion given (type, id, tag, visible), on this bar or,
+        ''' when Recursive is True, also inside its popups; Nothing when none fits.
+        ''' </summary>
+        Public Function FindControl(Optional ByVal Type As Object = Nothing, Optional ByVal Id As Object = Nothing, Optional ByVal Tag As Object = Nothing, Optional ByVal Visible As Object = Nothing, Optional ByVal Recursive As Object = Nothing) As CommandBarControl
+            Return items.Find(Type, Id, Tag, Visible, Given(Recursive) AndAlso CBool(Recursive))
+        End Function
+
+        Friend Shared Function Given(ByVal value As Object) As Boolean
+            Return value IsNot Nothing AndAlso Not TypeOf value Is System.Reflection.Missing
+        End Function
+    End Class
+
+    ''' <summary>The controls of a bar or of a popup, 1-based, found by position or caption.</summary>
+    Public Class CommandBarControls
+        Implements IEnumerable
+
+        Private ReadOnly list As New List(Of CommandBarControl)
+
+        Public ReadOnly Property Count() As Integer
+            Get
+                Return list.Count
+            End Get
+        End Property
+
+        ''' <summary>A control by its 1-based position or by its caption (the &amp; of its access key aside).</summary>
+        Default Public ReadOnly Property Item(ByVal Index As Object) As CommandBarControl
+            Get
+                If TypeOf Index Is String Then
+                    For Each c As CommandBarControl In list
+                        If String.Equals(c.Caption.Replace("&", ""), CStr(Index).Replace("&", ""), StringComparison.OrdinalIgnoreCase) Then Return c
+                    Next
+                    Throw New ArgumentException("No control named " & CStr(Index) & ".")
+                End If
+                Return list(CInt(Index) - 1)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Adds a button (the default) or a popup before the 1-based position Before, or at the end.
+        ''' </summary>
+        Public Function Add(Optional ByVal Type As Object = Nothing, Optional ByVal Id As Object = Nothing, Optional ByVal Parameter As Object = Nothing, Optional ByVal Before As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBarControl
+            Dim c As CommandBarControl
+            If CommandBar.Given(Type) AndAlso CInt(Type) = MsoControlType.msoControlPopup Then
+                c = New CommandBarPopup()
+            Else
+                c = New CommandBarButton()
+            End If
+            c.Parent = Me
+            If CommandBar.Given(Id) Then c.Id = CInt(Id)
+            If CommandBar.Given(Before) Then
+                list.Insert(CInt(Before) - 1, c)
+            Else
+                list.Add(c)
+            End If
+            Return c
+        End Function
+
+        Friend Sub Remove(ByVal c As CommandBarControl)
+            list.Remove(c)
+        End Sub
+
+        Friend Function IndexOf(ByVal c As CommandBarControl) As Integer
+            Return list.IndexOf(c) + 1
+        End Function
+
+        Friend Function Find(ByVal Type As Object, ByVal Id As Object, ByVal Tag As Object, ByVal Visible As Object, ByVal recursive As Boolean) As CommandBarControl
+            For Each c As CommandBarControl In list
+                If (Not CommandBar.Given(Type) OrElse c.Type = CInt(Type)) AndAlso
+                   (Not CommandBar.Given(Id) OrElse c.Id = CInt(Id)) AndAlso
+                   (Not CommandBar.Given(Tag) OrElse c.Tag = CStr(Tag)) AndAlso
+                   (Not CommandBar.Given(Visible) OrElse Not CBool(Visible) OrElse c.Visible) Then Return c
+                If recursive AndAlso TypeOf c Is CommandBarPopup Then
+                    Dim inner As CommandBarControl = CType(c, CommandBarPopup).Controls.Find(Type, Id, Tag, Visible, True)
+                    If inner IsNot Nothing Then Return inner
+                End If
+            Next
+            Return Nothing
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return list.ToArray().GetEnumerator()
+        End Function
+    End Class
+
+    Public MustInherit Class CommandBarControl
+        Friend Parent As CommandBarControls
+        Public Caption As String = ""
+        Public Tag As String = ""
+        Public OnAction As String = ""
+        Public Visible As Boolean = True
+        Public Id As Integer = 1
+
+        Public MustOverride ReadOnly Property Type() As MsoControlType
+
+        Public ReadOnly Property Index() As Integer
+            Get
+                Return Parent.IndexOf(Me)
+            End Get
+        End Property
+
+        Public Sub Delete()
+            Parent.Remove(Me)
+        End Sub
+    End Class
+
+    Public Class CommandBarButton
+        Inherits CommandBarControl
+
+        Public Style As MsoButtonStyle
+
+        Public Event Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
+
+        Public Overrides ReadOnly Property Type() As MsoControlType
+            Get
+                Return MsoControlType.msoControlButton
+            End Get
+        End Property
+
+        ''' <summary>What the host does when the button is clicked: tells its Click handlers.</summary>
+        Public Sub Execute()
+            Dim cancelDefault As Boolean = False
+            RaiseEvent Click(Me, cancelDefault)
+        End Sub
+    End Class
+
+    Public Class CommandBarPopup
+        Inherits CommandBarControl
+
+        Private ReadOnly items As New CommandBarControls()
+
+        Public Overrides ReadOnly Property Type() As MsoControlType
+            Get
+                Return MsoControlType.msoControlPopup
+            End Get
+        End Property
+
+        Public ReadOnly Property Controls() As CommandBarControls
+            Get
+                Return items
+            End Get
+        End Property
+    End Class
+End Namespace
+
+Namespace StandIn
+    ''' <summary>Every host shows command bars, "Standard" and "Menu Bar" among them.</summary>
+    Partial Public MustInherit Class HostApplication
+        Private bars As Microsoft.Office.Core.CommandBars
+
+        Public ReadOnly Property CommandBars() As Microsoft.Office.Core.CommandBars
+            Get
+                If bars Is Nothing Then bars = New Microsoft.Office.Core.CommandBars()
+                Return bars
+            End Get
+        End Property
+    End Class
+End Namespace
+
+' The hosts the add-in tells apart. They hold no document model: the converters reach their own
+' hosts (namespaces PowerPoint, Excel, Microsoft.Office.Interop.Publisher) through GetObject.
+Namespace Microsoft.Office.Interop.Word
+    Public Class Application
+        Inherits StandIn.HostApplication
+        Public ActiveFile As String
+
+        Public Overrides Sub OpenRunning(ByVal fileName As String)
+            ActiveFile = fileName
+        End Sub
+    End Class
+End Namespace
+
+Namespace Microsoft.Office.Interop.Excel
+    Public Class Application
+        Inherits StandIn.HostApplication
+        Public ActiveFile As String
+
+        Public Overrides Sub OpenRunning(ByVal fileName As String)
+            ActiveFile = fileName
+        End Sub
+    End Class
+End Namespace
+
+Namespace Microsoft.Office.Interop.PowerPoint
+    Public Class Application
+        Inherits StandIn.HostApplication
+        Public ActiveFile As String
+
+        Public Overrides Sub OpenRunning(ByVal fileName As String)
+            ActiveFile = fileName
+        End Sub
+    End Class
+End Namespace
