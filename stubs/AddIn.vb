@@ -94,26 +94,18 @@ Namespace Microsoft.Office.Core
 
     ''' <summary>The controls of a bar or of a popup, 1-based, found by position or caption.</summary>
     Public Class CommandBarControls
-        Implements IEnumerable
-
-        Private ReadOnly list As New List(Of CommandBarControl)
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
+        Inherits StandIn.OneBased(Of CommandBarControl)
 
         ''' <summary>A control by its 1-based position or by its caption (the &amp; of its access key aside).</summary>
-        Default Public ReadOnly Property Item(ByVal Index As Object) As CommandBarControl
+        Default Public Shadows ReadOnly Property Item(ByVal Index As Object) As CommandBarControl
             Get
                 If TypeOf Index Is String Then
-                    For Each c As CommandBarControl In list
+                    For Each c As CommandBarControl In List
                         If String.Equals(c.Caption.Replace("&", ""), CStr(Index).Replace("&", ""), StringComparison.OrdinalIgnoreCase) Then Return c
                     Next
                     Throw New ArgumentException("No control named " & CStr(Index) & ".")
                 End If
-                Return list(CInt(Index) - 1)
+                Return List(CInt(Index) - 1)
             End Get
         End Property
 
@@ -130,23 +122,23 @@ Namespace Microsoft.Office.Core
             c.Parent = Me
             If CommandBar.Given(Id) Then c.Id = CInt(Id)
             If CommandBar.Given(Before) Then
-                list.Insert(CInt(Before) - 1, c)
+                List.Insert(CInt(Before) - 1, c)
             Else
-                list.Add(c)
+                List.Add(c)
             End If
             Return c
         End Function
 
         Friend Sub Remove(ByVal c As CommandBarControl)
-            list.Remove(c)
+            List.Remove(c)
         End Sub
 
         Friend Function IndexOf(ByVal c As CommandBarControl) As Integer
-            Return list.IndexOf(c) + 1
+            Return List.IndexOf(c) + 1
         End Function
 
         Friend Function Find(ByVal Type As Object, ByVal Id As Object, ByVal Tag As Object, ByVal Visible As Object, ByVal recursive As Boolean) As CommandBarControl
-            For Each c As CommandBarControl In list
+            For Each c As CommandBarControl In List
                 If (Not CommandBar.Given(Type) OrElse c.Type = CInt(Type)) AndAlso
                    (Not CommandBar.Given(Id) OrElse c.Id = CInt(Id)) AndAlso
                    (Not CommandBar.Given(Tag) OrElse c.Tag = CStr(Tag)) AndAlso
@@ -157,10 +149,6 @@ Namespace Microsoft.Office.Core
                 End If
             Next
             Return Nothing
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return list.ToArray().GetEnumerator()
         End Function
     End Class
 
@@ -243,10 +231,9 @@ End Namespace
 Namespace Microsoft.Office.Interop.Word
     Public Class Application
         Inherits StandIn.HostApplication
-        Public ActiveFile As String
 
         Public Overrides Sub OpenRunning(ByVal fileName As String)
-            ActiveFile = fileName
+            ' This host holds no document model.
         End Sub
     End Class
 End Namespace
@@ -254,10 +241,9 @@ End Namespace
 Namespace Microsoft.Office.Interop.Excel
     Public Class Application
         Inherits StandIn.HostApplication
-        Public ActiveFile As String
 
         Public Overrides Sub OpenRunning(ByVal fileName As String)
-            ActiveFile = fileName
+            ' This host holds no document model.
         End Sub
     End Class
 End Namespace
@@ -265,10 +251,9 @@ End Namespace
 Namespace Microsoft.Office.Interop.PowerPoint
     Public Class Application
         Inherits StandIn.HostApplication
-        Public ActiveFile As String
 
         Public Overrides Sub OpenRunning(ByVal fileName As String)
-            ActiveFile = fileName
+            ' This host holds no document model.
         End Sub
     End Class
 End Namespace

@@ -87,10 +87,9 @@ Namespace Excel
     End Class
 
     Public Class Workbooks
-        Implements IEnumerable
+        Inherits OneBased(Of Workbook)
 
         Private ReadOnly app As Application
-        Friend ReadOnly List As New List(Of Workbook)
 
         Friend Sub New(ByVal app As Application)
             Me.app = app
@@ -106,16 +105,6 @@ Namespace Excel
             End If
             app.Active = book
             Return book
-        End Function
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.ToArray().GetEnumerator()
         End Function
     End Class
 
@@ -198,17 +187,11 @@ Namespace Excel
 
     ''' <summary>A workbook's sheets; Item answers late-bound (Object), as Excel does.</summary>
     Public Class Sheets
-        Friend ReadOnly List As New List(Of Worksheet)
+        Inherits OneBased(Of Worksheet)
 
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Object
+        Default Public Shadows ReadOnly Property Item(ByVal Index As Object) As Object
             Get
                 Return List(CInt(Index) - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return List.Count
             End Get
         End Property
     End Class
@@ -552,25 +535,13 @@ Namespace Excel
     End Class
 
     Public Class Shapes
-        Implements IEnumerable
-
-        Private ReadOnly list As New List(Of Shape)
+        Inherits OneBased(Of Shape)
 
         Friend Sub New(ByVal book As Workbook, ByVal owner As XElement)
             For Each s As XElement In owner.Elements("shape")
-                list.Add(New Shape(book, s))
+                List.Add(New Shape(book, s))
             Next
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return list.GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>A shape: a text frame of runs, or WordArt (an &lt;effect&gt; with one font).</summary>
@@ -669,19 +640,7 @@ Namespace Excel
     End Class
 
     Public Class ChartObjects
-        Friend ReadOnly List As New List(Of ChartObject)
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As ChartObject
-            Get
-                Return List(CInt(Index) - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
+        Inherits OneBased(Of ChartObject)
     End Class
 
     Public Class ChartObject
@@ -755,25 +714,13 @@ Namespace Excel
     End Class
 
     Public Class SeriesCollection
-        Private ReadOnly list As New List(Of Series)
+        Inherits OneBased(Of Series)
 
         Friend Sub New(ByVal book As Workbook, ByVal chart As XElement)
             For Each s As XElement In chart.Elements("series")
-                list.Add(New Series(book, s))
+                List.Add(New Series(book, s))
             Next
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Series
-            Get
-                Return list(CInt(Index) - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
     End Class
 
     Public Class Series
@@ -793,19 +740,7 @@ Namespace Excel
     End Class
 
     Public Class Points
-        Friend ReadOnly List As New List(Of Point)
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Point
-            Get
-                Return List(CInt(Index) - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
+        Inherits OneBased(Of Point)
     End Class
 
     Public Class Point

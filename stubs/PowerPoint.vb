@@ -53,24 +53,13 @@ Namespace PowerPoint
     End Class
 
     Public Class Presentations
+        Inherits StandIn.OneBased(Of Presentation)
+
         Private ReadOnly app As Application
-        Friend ReadOnly List As New List(Of Presentation)
 
         Friend Sub New(ByVal app As Application)
             Me.app = app
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Presentation
-            Get
-                Return List(index - 1)
-            End Get
-        End Property
 
         Public Function Open(ByVal FileName As String, Optional ByVal [ReadOnly] As MsoTriState = MsoTriState.msoFalse,
                              Optional ByVal Untitled As MsoTriState = MsoTriState.msoFalse,
@@ -155,25 +144,11 @@ Namespace PowerPoint
     End Class
 
     Public Class Slides
-        Private ReadOnly doc As Presentation
-        Private ReadOnly all As List(Of XElement)
+        Inherits StandIn.OneBased(Of Slide)
 
         Friend Sub New(ByVal doc As Presentation, ByVal root As XElement)
-            Me.doc = doc
-            all = root.Elements("slide").ToList()
+            List.AddRange(root.Elements("slide").Select(Function(e) New Slide(doc, e)))
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return all.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Slide
-            Get
-                Return New Slide(doc, all(index - 1))
-            End Get
-        End Property
     End Class
 
     Public Class Slide
@@ -228,25 +203,11 @@ Namespace PowerPoint
 
     ''' <summary>The &lt;shape&gt; children of an element (none when the element is missing).</summary>
     Public Class Shapes
-        Private ReadOnly doc As Presentation
-        Private ReadOnly all As New List(Of XElement)
+        Inherits StandIn.OneBased(Of Shape)
 
         Friend Sub New(ByVal doc As Presentation, ByVal container As XElement)
-            Me.doc = doc
-            If container IsNot Nothing Then all.AddRange(container.Elements("shape"))
+            If container IsNot Nothing Then List.AddRange(container.Elements("shape").Select(Function(e) New Shape(doc, e)))
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return all.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Shape
-            Get
-                Return New Shape(doc, all(index - 1))
-            End Get
-        End Property
     End Class
 
     Public Class GroupShapes
@@ -538,22 +499,26 @@ Namespace PowerPoint
     Public Class Table
         Private ReadOnly doc As Presentation
         Private ReadOnly element As XElement
+        Private ReadOnly tableRows As New Rows
+        Private ReadOnly tableColumns As New Columns
 
         Friend Sub New(ByVal doc As Presentation, ByVal element As XElement)
             Me.doc = doc
             Me.element = element
+            tableRows.List.AddRange(element.Elements("row"))
+            Dim first As XElement = element.Element("row")
+            If first IsNot Nothing Then tableColumns.List.AddRange(first.Elements("cell"))
         End Sub
 
         Public ReadOnly Property Rows() As Rows
             Get
-                Return New Rows(element.Elements("row").Count())
+                Return tableRows
             End Get
         End Property
 
         Public ReadOnly Property Columns() As Columns
             Get
-                Dim first As XElement = element.Element("row")
-                Return New Columns(If(first Is Nothing, 0, first.Elements("cell").Count()))
+                Return tableColumns
             End Get
         End Property
 
@@ -562,32 +527,14 @@ Namespace PowerPoint
         End Function
     End Class
 
+    ''' <summary>A table's &lt;row&gt; elements.</summary>
     Public Class Rows
-        Private ReadOnly number As Integer
-
-        Friend Sub New(ByVal number As Integer)
-            Me.number = number
-        End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return number
-            End Get
-        End Property
+        Inherits StandIn.OneBased(Of XElement)
     End Class
 
+    ''' <summary>The &lt;cell&gt; elements of a table's first row.</summary>
     Public Class Columns
-        Private ReadOnly number As Integer
-
-        Friend Sub New(ByVal number As Integer)
-            Me.number = number
-        End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return number
-            End Get
-        End Property
+        Inherits StandIn.OneBased(Of XElement)
     End Class
 
     Public Class Cell
@@ -628,25 +575,11 @@ Namespace PowerPoint
     End Class
 
     Public Class DiagramNodes
-        Private ReadOnly doc As Presentation
-        Private ReadOnly all As List(Of XElement)
+        Inherits StandIn.OneBased(Of DiagramNode)
 
         Friend Sub New(ByVal doc As Presentation, ByVal diagram As XElement)
-            Me.doc = doc
-            all = diagram.Elements("node").ToList()
+            List.AddRange(diagram.Elements("node").Select(Function(e) New DiagramNode(New Shape(doc, e))))
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return all.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As DiagramNode
-            Get
-                Return New DiagramNode(New Shape(doc, all(index - 1)))
-            End Get
-        End Property
     End Class
 
     ''' <summary>A diagram node: its shape holds its text, for every diagram type.</summary>

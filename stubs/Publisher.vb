@@ -22,14 +22,14 @@ Namespace Microsoft.Office.Interop.Publisher
     Partial Public Class Application
         Inherits StandIn.HostApplication
 
-        Private ReadOnly docs As New List(Of Document)
+        Private ReadOnly docs As New Documents
         Private active As Document
 
         Public Property ScreenUpdating() As Boolean = True
 
         Public ReadOnly Property Documents() As Documents
             Get
-                Return New Documents(docs)
+                Return docs
             End Get
         End Property
 
@@ -45,7 +45,7 @@ Namespace Microsoft.Office.Interop.Publisher
         ''' </summary>
         Public Function Open(ByVal Filename As String, Optional ByVal [ReadOnly] As Boolean = False, Optional ByVal AddToRecentFiles As Boolean = True, Optional ByVal SaveChanges As Integer = 1) As Document
             Dim d As New Document(Me, Filename, [ReadOnly])
-            docs.Add(d)
+            docs.List.Add(d)
             active = d
             Return d
         End Function
@@ -55,8 +55,8 @@ Namespace Microsoft.Office.Interop.Publisher
         End Sub
 
         Friend Sub Closed(ByVal d As Document)
-            docs.Remove(d)
-            If active Is d Then active = If(docs.Count > 0, docs(docs.Count - 1), Nothing)
+            docs.List.Remove(d)
+            If active Is d Then active = If(docs.Count > 0, docs(docs.Count), Nothing)
         End Sub
     End Class
 
@@ -67,23 +67,7 @@ Namespace Microsoft.Office.Interop.Publisher
 
     ''' <summary>The open documents, 1-based.</summary>
     Public Class Documents
-        Private ReadOnly list As List(Of Document)
-
-        Friend Sub New(ByVal list As List(Of Document))
-            Me.list = list
-        End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Document
-            Get
-                Return list(index - 1)
-            End Get
-        End Property
+        Inherits StandIn.OneBased(Of Document)
     End Class
 
     Public Interface _Document
@@ -181,25 +165,11 @@ Namespace Microsoft.Office.Interop.Publisher
 
     ''' <summary>The pages of a document, 1-based.</summary>
     Public Class Pages
-        Protected ReadOnly doc As Document
-        Protected ReadOnly list As List(Of XElement)
+        Inherits StandIn.OneBased(Of Page)
 
         Friend Sub New(ByVal doc As Document, ByVal elements As IEnumerable(Of XElement))
-            Me.doc = doc
-            list = elements.ToList()
+            List.AddRange(elements.Select(Function(e) New Page(doc, e)))
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Page
-            Get
-                Return New Page(doc, list(index - 1))
-            End Get
-        End Property
     End Class
 
     Public Class MasterPages
@@ -257,25 +227,11 @@ Namespace Microsoft.Office.Interop.Publisher
 
     ''' <summary>The shapes of a page or group, 1-based.</summary>
     Public Class Shapes
-        Private ReadOnly doc As Document
-        Private ReadOnly list As List(Of XElement)
+        Inherits StandIn.OneBased(Of Shape)
 
         Friend Sub New(ByVal doc As Document, ByVal elements As IEnumerable(Of XElement))
-            Me.doc = doc
-            list = elements.ToList()
+            List.AddRange(elements.Select(Function(e) New Shape(doc, e)))
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Shape
-            Get
-                Return New Shape(doc, list(index - 1))
-            End Get
-        End Property
     End Class
 
     Public Class GroupShapes
@@ -381,38 +337,22 @@ Namespace Microsoft.Office.Interop.Publisher
 
         ''' <summary>The cells from row/column start to end, row by row; a value below 1 means from the first or to the last.</summary>
         Public Function Cells(Optional ByVal StartRow As Integer = -1, Optional ByVal StartColumn As Integer = -1, Optional ByVal EndRow As Integer = -1, Optional ByVal EndColumn As Integer = -1) As CellRange
-            Dim picked As New List(Of Cell)
+            Dim picked As New CellRange
             Dim rows As List(Of XElement) = element.Elements("row").ToList()
             For r As Integer = 1 To rows.Count
                 If r < StartRow OrElse (EndRow > 0 AndAlso r > EndRow) Then Continue For
                 Dim cols As List(Of XElement) = rows(r - 1).Elements("cell").ToList()
                 For c As Integer = 1 To cols.Count
                     If c < StartColumn OrElse (EndColumn > 0 AndAlso c > EndColumn) Then Continue For
-                    picked.Add(New Cell(doc, cols(c - 1)))
+                    picked.List.Add(New Cell(doc, cols(c - 1)))
                 Next
             Next
-            Return New CellRange(picked)
+            Return picked
         End Function
     End Class
 
     Public Class CellRange
-        Private ReadOnly list As List(Of Cell)
-
-        Friend Sub New(ByVal list As List(Of Cell))
-            Me.list = list
-        End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As Cell
-            Get
-                Return list(index - 1)
-            End Get
-        End Property
+        Inherits StandIn.OneBased(Of Cell)
     End Class
 
     Public Class Cell

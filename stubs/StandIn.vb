@@ -50,6 +50,30 @@ Namespace StandIn
         Public MustOverride Sub OpenRunning(ByVal fileName As String)
     End Class
 
+    ''' <summary>A host's 1-based collection, as Office answers them: Count, Item(i) and For Each.</summary>
+    Public Class OneBased(Of T)
+        Implements IEnumerable
+
+        Friend ReadOnly List As New List(Of T)
+
+        Public ReadOnly Property Count() As Integer
+            Get
+                Return List.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal Index As Integer) As T
+            Get
+                Return List(Index - 1)
+            End Get
+        End Property
+
+        ''' <summary>Over a copy, so that the loop may close or remove what it passes.</summary>
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return List.ToArray().GetEnumerator()
+        End Function
+    End Class
+
     ''' <summary>The formatting of one character.</summary>
     Public Class CharFormat
         Public Name As String = "Arial"
