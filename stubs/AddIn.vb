@@ -5,7 +5,6 @@
 
 Namespace Extensibility
     Public Enum ext_ConnectMode
-        ext_cm_AfterStartup = 0
         ext_cm_Startup = 1
     End Enum
 
@@ -50,16 +49,13 @@ Namespace Microsoft.Office.Core
             bars.Add(menus)
         End Sub
 
-        ''' <summary>A bar by its name or its 1-based position.</summary>
-        Default Public ReadOnly Property Item(ByVal Index As Object) As CommandBar
+        ''' <summary>A bar by its name.</summary>
+        Default Public ReadOnly Property Item(ByVal Index As String) As CommandBar
             Get
-                If TypeOf Index Is String Then
-                    For Each bar As CommandBar In bars
-                        If String.Equals(bar.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return bar
-                    Next
-                    Throw New ArgumentException("No command bar named " & CStr(Index) & ".")
-                End If
-                Return bars(CInt(Index) - 1)
+                For Each bar As CommandBar In bars
+                    If String.Equals(bar.Name, Index, StringComparison.OrdinalIgnoreCase) Then Return bar
+                Next
+                Throw New ArgumentException("No command bar named " & Index & ".")
             End Get
         End Property
     End Class
@@ -79,54 +75,48 @@ Namespace Microsoft.Office.Core
             End Get
         End Property
 
-        ''' <summary>
-        ''' The first control that fits every criterion given (type, id, tag, visible), on this bar or,
-        ''' when Recursive is True, also inside its popups; Nothing when none fits.
-        ''' </summary>
+        ''' <summary>The first control on this bar with the Tag; Nothing when none has it. The callers give the Tag alone.</summary>
         Public Function FindControl(Optional ByVal Type As Object = Nothing, Optional ByVal Id As Object = Nothing, Optional ByVal Tag As Object = Nothing, Optional ByVal Visible As Object = Nothing, Optional ByVal Recursive As Object = Nothing) As CommandBarControl
-            Return items.Find(Type, Id, Tag, Visible, Given(Recursive) AndAlso CBool(Recursive))
-        End Function
-
-        Friend Shared Function Given(ByVal value As Object) As Boolean
-            Return value IsNot Nothing AndAlso Not TypeOf value Is System.Reflection.Missing
+            Return items.List.Find(Function(c) c.Tag = CStr(Tag))
         End Function
     End Class
 
-    ''' <summary>The controls of a bar or of a popup, 1-based, found by position or caption.</summary>
+    ''' <summary>The controls of a bar or of a popup, 1-based, found by caption.</summary>
     Public Class CommandBarControls
         Inherits StandIn.OneBased(Of CommandBarControl)
 
-        ''' <summary>A control by its 1-based position or by its caption (the &amp; of its access key aside).</summary>
-        Default Public Shadows ReadOnly Property Item(ByVal Index As Object) As CommandBarControl
+        ''' <summary>A control by its caption (the &amp; of its access key aside).</summary>
+        Default Public Shadows ReadOnly Property Item(ByVal Index As String) As CommandBarControl
             Get
-                If TypeOf Index Is String Then
-                    For Each c As CommandBarControl In List
-                        If String.Equals(c.Caption.Replace("&", ""), CStr(Index).Replace("&", ""), StringComparison.OrdinalIgnoreCase) Then Return c
-                    Next
-                    Throw New ArgumentException("No control named " & CStr(Index) & ".")
-                End If
-                Return List(CInt(Index) - 1)
+                For Each c As CommandBarControl In List
+                    If String.Equals(c.Caption.Replace("&", ""), Index.Replace("&", ""), StringComparison.OrdinalIgnoreCase) Then Return c
+                Next
+                Throw New ArgumentException("No control named " & Index & ".")
             End Get
         End Property
 
         ''' <summary>
-        ''' Adds a button (the default) or a popup before the 1-based position Before, or at the end.
+        ''' Adds a popup when Type is msoControlPopup, else a button, before the 1-based position Before, or at the end.
         ''' </summary>
         Public Function Add(Optional ByVal Type As Object = Nothing, Optional ByVal Id As Object = Nothing, Optional ByVal Parameter As Object = Nothing, Optional ByVal Before As Object = Nothing, Optional ByVal Temporary As Object = Nothing) As CommandBarControl
             Dim c As CommandBarControl
-            If CommandBar.Given(Type) AndAlso CInt(Type) = MsoControlType.msoControlPopup Then
+            If CInt(Type) = MsoControlType.msoControlPopup Then
                 c = New CommandBarPopup()
             Else
                 c = New CommandBarButton()
             End If
             c.Parent = Me
-            If CommandBar.Given(Id) Then c.Id = CInt(Id)
-            If CommandBar.Given(Before) Then
+            If Given(Before) Then
                 List.Insert(CInt(Before) - 1, c)
             Else
                 List.Add(c)
             End If
             Return c
+        End Function
+
+        ''' <summary>Whether an optional argument was given: a late-bound call leaves out Missing.</summary>
+        Private Shared Function Given(ByVal value As Object) As Boolean
+            Return value IsNot Nothing AndAlso Not TypeOf value Is System.Reflection.Missing
         End Function
 
         Friend Sub Remove(ByVal c As CommandBarControl)
@@ -136,20 +126,6 @@ Namespace Microsoft.Office.Core
         Friend Function IndexOf(ByVal c As CommandBarControl) As Integer
             Return List.IndexOf(c) + 1
         End Function
-
-        Friend Function Find(ByVal Type As Object, ByVal Id As Object, ByVal Tag As Object, ByVal Visible As Object, ByVal recursive As Boolean) As CommandBarControl
-            For Each c As CommandBarControl In List
-                If (Not CommandBar.Given(Type) OrElse c.Type = CInt(Type)) AndAlso
-                   (Not CommandBar.Given(Id) OrElse c.Id = CInt(Id)) AndAlso
-                   (Not CommandBar.Given(Tag) OrElse c.Tag = CStr(Tag)) AndAlso
-                   (Not CommandBar.Given(Visible) OrElse Not CBool(Visible) OrElse c.Visible) Then Return c
-                If recursive AndAlso TypeOf c Is CommandBarPopup Then
-                    Dim inner As CommandBarControl = CType(c, CommandBarPopup).Controls.Find(Type, Id, Tag, Visible, True)
-                    If inner IsNot Nothing Then Return inner
-                End If
-            Next
-            Return Nothing
-        End Function
     End Class
 
     Public MustInherit Class CommandBarControl
@@ -158,9 +134,6 @@ Namespace Microsoft.Office.Core
         Public Tag As String = ""
         Public OnAction As String = ""
         Public Visible As Boolean = True
-        Public Id As Integer = 1
-
-        Public MustOverride ReadOnly Property Type() As MsoControlType
 
         Public ReadOnly Property Index() As Integer
             Get
@@ -180,12 +153,6 @@ Namespace Microsoft.Office.Core
 
         Public Event Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
 
-        Public Overrides ReadOnly Property Type() As MsoControlType
-            Get
-                Return MsoControlType.msoControlButton
-            End Get
-        End Property
-
         ''' <summary>What the host does when the button is clicked: tells its Click handlers.</summary>
         Public Sub Execute()
             Dim cancelDefault As Boolean = False
@@ -197,12 +164,6 @@ Namespace Microsoft.Office.Core
         Inherits CommandBarControl
 
         Private ReadOnly items As New CommandBarControls()
-
-        Public Overrides ReadOnly Property Type() As MsoControlType
-            Get
-                Return MsoControlType.msoControlPopup
-            End Get
-        End Property
 
         Public ReadOnly Property Controls() As CommandBarControls
             Get

@@ -501,13 +501,10 @@ Namespace Excel
             End Set
         End Property
 
-        Public Property Color() As Object
+        Public ReadOnly Property Color() As Object
             Get
                 Return Answer(Function(f) f.Color)
             End Get
-            Set(ByVal value As Object)
-                span.SetEach(Sub(f) f.Color = CInt(value))
-            End Set
         End Property
 
         ''' <summary>The palette entry nearest the colour; automatic for the default colour 0.</summary>

@@ -66,7 +66,7 @@ Namespace PowerPoint
                              Optional ByVal WithWindow As MsoTriState = MsoTriState.msoTrue) As Presentation
             Dim p As New Presentation(app, FileName)
             List.Add(p)
-            If WithWindow <> MsoTriState.msoFalse Then app.active = p
+            app.active = p
             Return p
         End Function
     End Class

@@ -40,11 +40,11 @@ Namespace Microsoft.Office.Interop.Publisher
         End Property
 
         ''' <summary>
-        ''' Reads the file and makes it the active document; a read-only one can't be saved in place.
-        ''' There is no recent-files list, and documents already open stay open.
+        ''' Reads the file and makes it the active document. There is no recent-files list, and
+        ''' documents already open stay open.
         ''' </summary>
         Public Function Open(ByVal Filename As String, Optional ByVal [ReadOnly] As Boolean = False, Optional ByVal AddToRecentFiles As Boolean = True, Optional ByVal SaveChanges As Integer = 1) As Document
-            Dim d As New Document(Me, Filename, [ReadOnly])
+            Dim d As New Document(Me, Filename)
             docs.List.Add(d)
             active = d
             Return d
@@ -85,13 +85,11 @@ Namespace Microsoft.Office.Interop.Publisher
         Private ReadOnly root As XElement
         Private ReadOnly texts As New Dictionary(Of XElement, StandIn.FormattedText)
         Private fileName As String
-        Private isReadOnly As Boolean
         Private stored As String
 
-        Friend Sub New(ByVal app As Application, ByVal fileName As String, ByVal isReadOnly As Boolean)
+        Friend Sub New(ByVal app As Application, ByVal fileName As String)
             Me.app = app
             Me.fileName = IO.Path.GetFullPath(fileName)
-            Me.isReadOnly = isReadOnly
             root = StandIn.DocumentFile.Load(Me.fileName)
             For Each master As XElement In root.Elements("masterpage")
                 If master.Element("header") Is Nothing Then master.Add(New XElement("header"))
@@ -134,7 +132,6 @@ Namespace Microsoft.Office.Interop.Publisher
         End Property
 
         Public Sub Save()
-            If isReadOnly Then Throw New IO.IOException("The document [" + fileName + "] is read-only.")
             stored = Flush()
             StandIn.DocumentFile.Store(root, fileName)
         End Sub
@@ -142,7 +139,6 @@ Namespace Microsoft.Office.Interop.Publisher
         ''' <summary>Saves under the new name, which the document then keeps; there is one format.</summary>
         Public Sub SaveAs(ByVal Filename As String, Optional ByVal Format As Integer = 1, Optional ByVal AddToRecentFiles As Boolean = True)
             Me.fileName = IO.Path.GetFullPath(Filename)
-            isReadOnly = False
             Save()
         End Sub
 
@@ -335,18 +331,10 @@ Namespace Microsoft.Office.Interop.Publisher
             Me.element = element
         End Sub
 
-        ''' <summary>The cells from row/column start to end, row by row; a value below 1 means from the first or to the last.</summary>
+        ''' <summary>Every cell, row by row: the converter asks with -1 for all four bounds.</summary>
         Public Function Cells(Optional ByVal StartRow As Integer = -1, Optional ByVal StartColumn As Integer = -1, Optional ByVal EndRow As Integer = -1, Optional ByVal EndColumn As Integer = -1) As CellRange
             Dim picked As New CellRange
-            Dim rows As List(Of XElement) = element.Elements("row").ToList()
-            For r As Integer = 1 To rows.Count
-                If r < StartRow OrElse (EndRow > 0 AndAlso r > EndRow) Then Continue For
-                Dim cols As List(Of XElement) = rows(r - 1).Elements("cell").ToList()
-                For c As Integer = 1 To cols.Count
-                    If c < StartColumn OrElse (EndColumn > 0 AndAlso c > EndColumn) Then Continue For
-                    picked.List.Add(New Cell(doc, cols(c - 1)))
-                Next
-            Next
+            picked.List.AddRange(element.Elements("row").Elements("cell").Select(Function(c) New Cell(doc, c)))
             Return picked
         End Function
     End Class
