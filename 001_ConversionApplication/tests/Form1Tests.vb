@@ -18,25 +18,11 @@ Public Class Form1Tests
     ' Fills the boxes the Browse dialog fills, presses Convert and answers the MsgBox it opens
     ' (a Windows Forms timer closes it); returns the message shown.
     Private Function Convert(ByVal source As String, ByVal target As String) As String
-        Dim said As String = Nothing
         Dim f As New Form1()
-        Dim t As New Timer()
-        t.Interval = 200
-        AddHandler t.Tick, Sub()
-                               For Each box As Form In Application.OpenForms
-                                   If box.GetType().Name = "MessageBoxForm" Then
-                                       said = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
-                                       box.Close()
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
         f.Show()
         f.tbNonUniFile.Text = source
         f.tbUniFile.Text = target
-        t.Start()
-        f.ConvertBtn.PerformClick()
-        t.Stop()
+        Dim said As String = Answering(AddressOf f.ConvertBtn.PerformClick)
         f.Close()
         Return said
     End Function

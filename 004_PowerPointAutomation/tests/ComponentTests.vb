@@ -33,18 +33,9 @@ Public Class ComponentTests
         Dim before As String = IO.File.ReadAllText(source)
         ConvertToUnicode = New ZenbeLio.ConversionController
         Dim f As New Automation()
-        Dim t As New Timer()
-        t.Interval = 200
-        AddHandler t.Tick, Sub()
-                               For Each box As Form In Application.OpenForms
-                                   If box.GetType().Name = "MessageBoxForm" Then box.Close() : Exit For
-                               Next
-                           End Sub
         ' As "To Unicode" does: the copy is saved first, converted, then saved again.
         myPresent.SaveAs(copy)
-        t.Start()
-        Convert(f)
-        t.Stop()
+        Answering(Sub() Convert(f))
         myPresent.Save()
         f.Dispose()
         Dim runs = XElement.Load(copy).Descendants("run").Select(Function(r) r.@font & " " & r.@size & " " & r.Value)

@@ -27,19 +27,7 @@ Public Class ComponentTests
 
     <Fact>
     Public Sub ConvertsDocumentIntoUnicodeCopy()
-        Dim said As String = Nothing
         Dim form As New Automation()
-        Dim t As New Timer()
-        t.Interval = 200
-        AddHandler t.Tick, Sub()
-                               For Each box As Form In Application.OpenForms
-                                   If box.GetType().Name = "MessageBoxForm" Then
-                                       said = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
-                                       box.Close()
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
         Dim limon As String = "<run font=""Limon S1"" size=""20"">eKa</run>"
         Component.myDocument = Open("<masterpage><header>" & limon & "<run font=""Arial""> 1</run></header></masterpage>" &
             "<page><textbox>" & limon & "</textbox><group><group><textbox>" & limon & "</textbox></group></group>" &
@@ -47,9 +35,7 @@ Public Class ComponentTests
         Dim copy As String = Path.Combine(folder, "copy(Unicode).pub")
         Component.ConvertToUnicode = New ZenbeLio.ConversionController()
         Component.myDocument.SaveAs(copy, 1, -1)
-        t.Start()
-        Component.Convert(form)
-        t.Stop()
+        Dim said As String = Answering(Sub() Component.Convert(form))
         Component.myDocument.Save()
 
         Assert.Equal("The process has been successfully completed.", said)
