@@ -192,29 +192,17 @@ End Namespace
 Namespace Microsoft.Office.Interop.Word
     Public Class Application
         Inherits StandIn.HostApplication
-
-        Public Overrides Sub OpenRunning(ByVal fileName As String)
-            ' This host holds no document model.
-        End Sub
     End Class
 End Namespace
 
 Namespace Microsoft.Office.Interop.Excel
     Public Class Application
         Inherits StandIn.HostApplication
-
-        Public Overrides Sub OpenRunning(ByVal fileName As String)
-            ' This host holds no document model.
-        End Sub
     End Class
 End Namespace
 
 Namespace Microsoft.Office.Interop.PowerPoint
     Public Class Application
         Inherits StandIn.HostApplication
-
-        Public Overrides Sub OpenRunning(ByVal fileName As String)
-            ' This host holds no document model.
-        End Sub
     End Class
 End Namespace

@@ -45,9 +45,13 @@ End Module
 
 Namespace StandIn
 
-    ''' <summary>A host application: the running one opens OFFICE_DOCUMENT and makes it active.</summary>
+    ''' <summary>
+    ''' A host application: the running one opens OFFICE_DOCUMENT and makes it active. A host that
+    ''' holds no document model opens nothing.
+    ''' </summary>
     Partial Public MustInherit Class HostApplication
-        Public MustOverride Sub OpenRunning(ByVal fileName As String)
+        Public Overridable Sub OpenRunning(ByVal fileName As String)
+        End Sub
     End Class
 
     ''' <summary>A host's 1-based collection, as Office answers them: Count, Item(i) and For Each.</summary>
