@@ -329,7 +329,7 @@ Public Class ABCEngine
                     End If
 
                 ElseIf branch.type = KhmerScriptSet.EAST_VOWEL OrElse branch.type = KhmerScriptSet.SOUTH_VOWEL OrElse _
-                       branch.type = KhmerScriptSet.NORTH_VOWEL Then
+                       branch.type = KhmerScriptSet.NORTH_VOWEL AndAlso branch.code <> VariousSignSet.NIKAHIT Then
 
                     i += 1
 
@@ -345,7 +345,7 @@ Public Class ABCEngine
                     Dim backUni As UnicodeWithType = catchSpecialCaseNYO(khmerUni, str, j)
 
                     If i <= j Then
-                        i = j - 1
+                        i = Math.Min(j - 1, i + 1)
                     Else
                         i = j
                     End If

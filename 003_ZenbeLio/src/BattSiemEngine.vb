@@ -371,22 +371,23 @@ Public Class BattSiemEngine
                     End If
                 ElseIf nextUni.type = KhmerScriptSet.EAST_VOWEL OrElse _
                        nextUni.type = KhmerScriptSet.SOUTH_VOWEL OrElse _
-                       nextUni.type = KhmerScriptSet.NORTH_VOWEL Then
+                       nextUni.type = KhmerScriptSet.NORTH_VOWEL AndAlso nextUni.code <> VariousSignSet.NIKAHIT Then
                     ' The vowel is not consumed. i moves only past the SRAK_AA, so the vowel is
                     ' emitted after the NYO.
                     i += 1
                     Return New UnicodeWithType(ConsonantSet.NYO, KhmerScriptSet.CONSONANT_MUUSIKATOAN)
                 ElseIf nextUni.code = VariousSignSet.NIKAHIT Then
                     ' A NIKAHIT follows the SRAK_AA, so look past it with a copy of the pointer
-                    ' placed on the NIKAHIT. j starts at i + 1 and only grows, so i always ends at
-                    ' j - 1, one before where the inner call stopped. If nothing matched past the
+                    ' placed on the NIKAHIT. j starts at i + 1 and only grows; i ends one before where
+                    ' the inner call stopped, but never past the NIKAHIT, which is read next even
+                    ' when the inner call consumed a "J" after it. If nothing matched past the
                     ' NIKAHIT, i stays on the SRAK_AA. Example: PO at 0, SRAK_AA at 1, NIKAHIT at
                     ' 2, east vowel at 3. i becomes 2, so the output is NYO, then NIKAHIT, then
                     ' the vowel.
                     j = i + 1
                     temp = catchSpecialCaseNYO(khmerUni, str, j)
                     If i <= j Then
-                        i = j - 1 'This happens rarely
+                        i = Math.Min(j - 1, i + 1)
                     Else
                         i = j
                     End If

@@ -11,7 +11,7 @@ Public Class Engine
     ''' maps code 65 to 6016 with type 1.
     ''' </summary>
     Public Sub New(ByVal fileName As String)
-        Dim file As IO.StreamReader
+        Dim file As IO.StreamReader = Nothing
         Try
             dico = New FontDictionary
             If checkHeader(fileName) Then
@@ -23,9 +23,9 @@ Public Class Engine
                 Dim uniTypePair As UnicodeWithType
                 While Not Line Is Nothing
                     Line = file.ReadLine
-                    ' ReadLine returns Nothing at end of file, and VB treats Nothing = "" as True,
-                    ' so the last read takes Continue While and the loop then ends.
-                    If Line = "" OrElse Line.Substring(0, 1) = "#" Then
+                    ' ReadLine returns Nothing at end of file, and VB's Trim gives "" for it, so the
+                    ' last read, like a blank line, takes Continue While and the loop then ends.
+                    If Trim(Line) = "" OrElse Line.Substring(0, 1) = "#" Then
                         Continue While
                     Else
                         ' The comment test runs before Trim, so "#" must be in the first column. A
@@ -44,11 +44,12 @@ Public Class Engine
                 Throw New Exception("NOT TALRITEC FILE : The file < " + fileName + "> might have been changed. Please check again!!!")
             End If
 
-            file.Close()
         Catch ex As Exception
             ' Any failure, including a missing header, is rethrown as a plain Exception that keeps
             ' only the message.
             Throw New Exception(ex.Message)
+        Finally
+            If file IsNot Nothing Then file.Close()
         End Try
     End Sub
     ''' <summary>
@@ -96,6 +97,7 @@ Public Class Engine
                     Exit While
                 End If
             End While
+            file.Close()
 
             If Line <> vbNullString AndAlso Line <> "" AndAlso Line.Trim = "# Author : PAN Localization Cambodia" Then
                 Return True

@@ -91,7 +91,7 @@ Public Class FKEngine
 
                 Case SpecialScriptSet.SRAK_OM
                     khmerArray.Add(New SouthVowel(DependentVowelSignSet.SRAK_U))
-                    khmerArray.Add(New IndependentScript(VariousSignSet.NIKAHIT))
+                    khmerArray.Add(New NorthVowel(VariousSignSet.NIKAHIT))
 
                 ' VB Select Case has no fall-through, so this empty case drops the character and
                 ' adds nothing.
@@ -109,7 +109,7 @@ Public Class FKEngine
         End Try
     End Sub
 
-    Private Sub catchIndependentScriptCase(ByVal khmerUni As UnicodeWithType, ByRef khmerArray As Collection, ByVal str As String, ByVal i As Long)
+    Private Sub catchIndependentScriptCase(ByVal khmerUni As UnicodeWithType, ByRef khmerArray As Collection, ByVal str As String, ByRef i As Long)
         Dim kCodePair2 As UnicodeWithType
         Dim kScript As KhmerScript
         Dim uni As UnicodeWithType
@@ -311,11 +311,11 @@ Public Class FKEngine
                             If i < str.Length - 1 Then
                                 i = i + 1
                                 khPairNikahit = eng.getUnicode(AscW(str.Chars(i)))
-                                If (khPairSrakAA.type = KhmerScriptSet.EAST_SUBSCRIPT) OrElse _
-                                (khPairSrakAA.type = KhmerScriptSet.SOUTH_SUBSCRIPT) OrElse _
-                                (khPairSrakAA.type = KhmerScriptSet.EAST_VOWEL) OrElse _
-                                (khPairSrakAA.type = KhmerScriptSet.SOUTH_VOWEL) OrElse _
-                                (khPairSrakAA.type = KhmerScriptSet.NORTH_VOWEL) Then
+                                If (khPairNikahit.type = KhmerScriptSet.EAST_SUBSCRIPT) OrElse _
+                                (khPairNikahit.type = KhmerScriptSet.SOUTH_SUBSCRIPT) OrElse _
+                                (khPairNikahit.type = KhmerScriptSet.EAST_VOWEL) OrElse _
+                                (khPairNikahit.type = KhmerScriptSet.SOUTH_VOWEL) OrElse _
+                                (khPairNikahit.type = KhmerScriptSet.NORTH_VOWEL) Then
                                     i = i - 2
                                     Return New UnicodeWithType(ConsonantSet.NYO, KhmerScriptSet.CONSONANT_MUUSIKATOAN)
                                 Else

@@ -103,11 +103,11 @@ Public Class KhekEngine
     End Sub
 
     ''' <summary>
-    ''' i is passed by value here, so any look-ahead done by catchSpecialCases in this method does
-    ''' not move the caller's position.
+    ''' i is passed by reference, so characters merged by catchSpecialCases in this method (QU and
+    ''' TRIISAP into QUK) are skipped by the caller.
     ''' </summary>
     Private Sub catchIndependentScriptCase(ByVal khmerUni As UnicodeWithType, ByRef khmerArray As Collection, _
-                                           ByVal str As String, ByVal i As Long)
+                                           ByVal str As String, ByRef i As Long)
         Try
             If khmerUni.code = VariousSignSet.YUUKALEAPINTU Then
 
@@ -315,7 +315,7 @@ Public Class KhekEngine
                                     If i < str.Length - 1 Then
                                         i += 1
                                         Dim uni3 As UnicodeWithType = eng.getUnicode(str(CInt(i)))
-                                        If vs_uni.type = KhmerScriptSet.EAST_SUBSCRIPT OrElse vs_uni.type = KhmerScriptSet.SOUTH_SUBSCRIPT OrElse vs_uni.type = KhmerScriptSet.EAST_VOWEL OrElse vs_uni.type = KhmerScriptSet.SOUTH_VOWEL OrElse vs_uni.type = KhmerScriptSet.NORTH_VOWEL Then
+                                        If uni3.type = KhmerScriptSet.EAST_SUBSCRIPT OrElse uni3.type = KhmerScriptSet.SOUTH_SUBSCRIPT OrElse uni3.type = KhmerScriptSet.EAST_VOWEL OrElse uni3.type = KhmerScriptSet.SOUTH_VOWEL OrElse uni3.type = KhmerScriptSet.NORTH_VOWEL Then
                                             ' i has moved three places. Stepping back two leaves
                                             ' it on SRAK_AA, so PO and SRAK_AA are consumed as NYO
                                             ' and NIKAHIT is read next. Stepping back three

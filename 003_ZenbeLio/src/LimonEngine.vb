@@ -80,7 +80,7 @@ Public Class LimonEngine
     Private Sub catchIndependentScriptCase(ByVal khmerUni As UnicodeWithType, _
                                     ByRef khmerArray As Collection, _
                                     ByVal str As String, _
-                                    ByVal i As Int64)
+                                    ByRef i As Int64)
 
         Dim npStackUnicode As UnicodeWithType, previousUnicode As UnicodeWithType
 
@@ -349,14 +349,13 @@ Public Class LimonEngine
                                 i += 1
                                 followingUnicode = Me.eng.getUnicode(str(i))
 
-                                If arrowWithType.type = KhmerScriptSet.EAST_SUBSCRIPT OrElse _
-                                    arrowWithType.type = KhmerScriptSet.SOUTH_SUBSCRIPT OrElse _
-                                    arrowWithType.type = KhmerScriptSet.EAST_VOWEL OrElse _
-                                    arrowWithType.type = KhmerScriptSet.SOUTH_VOWEL OrElse _
-                                    arrowWithType.type = KhmerScriptSet.NORTH_VOWEL Then
-                                    ' This tests the NIKAHIT's own type, not the following
-                                    ' character's. On a match i steps back two, to SRAK_AA, so
-                                    ' toCSS reads NIKAHIT again.
+                                If followingUnicode.type = KhmerScriptSet.EAST_SUBSCRIPT OrElse _
+                                    followingUnicode.type = KhmerScriptSet.SOUTH_SUBSCRIPT OrElse _
+                                    followingUnicode.type = KhmerScriptSet.EAST_VOWEL OrElse _
+                                    followingUnicode.type = KhmerScriptSet.SOUTH_VOWEL OrElse _
+                                    followingUnicode.type = KhmerScriptSet.NORTH_VOWEL Then
+                                    ' The character after the NIKAHIT decides. On a match i steps
+                                    ' back two, to SRAK_AA, so toCSS reads NIKAHIT again.
                                     npStackUnicode = _
                                         New UnicodeWithType(ConsonantSet.NYO, _
                                                                 KhmerScriptSet.CONSONANT_MUUSIKATOAN)

@@ -336,7 +336,7 @@ Public Class VORLEAKEngine
 
                 ElseIf (nextUni.type = KhmerScriptSet.EAST_VOWEL _
                  Or nextUni.type = KhmerScriptSet.SOUTH_VOWEL _
-                 Or nextUni.type = KhmerScriptSet.NORTH_VOWEL) Then
+                 Or nextUni.type = KhmerScriptSet.NORTH_VOWEL And nextUni.code <> VariousSignSet.NIKAHIT) Then
 
                     i = i + 1
                     Return New UnicodeWithType(ConsonantSet.NYO, _
@@ -350,12 +350,13 @@ Public Class VORLEAKEngine
                     Dim category As UnicodeWithType = _
                      catchSpecialCaseNYO(khmerUni, str, k)
 
-                    ' i ends one before the nested result. For SRAK_AA, nikahit, then a vowel,
-                    ' that is the nikahit position, so the nikahit follows the merged NYO. When
-                    ' the nested check fails, k is still the nikahit position and i lands back on
-                    ' SRAK_AA, so nothing is merged.
+                    ' i ends one before the nested result, but never past the nikahit, which is
+                    ' read next even when a "J" after it was consumed. For SRAK_AA, nikahit, then
+                    ' a vowel, that is the nikahit position, so the nikahit follows the merged
+                    ' NYO. When the nested check fails, k is still the nikahit position and i lands
+                    ' back on SRAK_AA, so nothing is merged.
                     If (i <= k) Then
-                        i = k - 1
+                        i = Math.Min(k - 1, i + 1)
                     Else
                         i = k
                     End If

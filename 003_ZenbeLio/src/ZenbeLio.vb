@@ -434,16 +434,17 @@ Public Class ConversionController
         Dim i As Integer = 0
         Dim j As Integer = 0
         Dim element As Boolean
+        Dim fileStream As IO.StreamReader = Nothing
         Try
-            Dim fileStream As IO.StreamReader = IO.File.OpenText(filename)
+            fileStream = IO.File.OpenText(filename)
             line = ""
             Do
                 If checkHeader(filename) Then
                     line = fileStream.ReadLine
                     ' A # marks a comment only in the first column, since this test runs
-                    ' before Trim. At end of file ReadLine gives Nothing, which VB compares
-                    ' equal to "", so the row branch is skipped and the loop exits.
-                    If (line <> "" AndAlso line.Substring(0, 1) <> "#") Then
+                    ' before Trim. At end of file ReadLine gives Nothing, which Trim turns
+                    ' into "", so the row branch is skipped, as for a blank line, and the loop exits.
+                    If (Trim(line) <> "" AndAlso line.Substring(0, 1) <> "#") Then
                         line = Trim(line)
                         For j = 0 To 9
                             ' Each cell is one character read by CBool: 0 gives False, any
@@ -460,11 +461,12 @@ Public Class ConversionController
                     Throw New Exception("NOT TALRITEC FILE : The file < " + filename + "> might have been changed. Please check again!!!")
                 End If
             Loop While (line IsNot Nothing)
-            fileStream.Close()
         Catch ex As ArgumentException
             Throw New Exception(ex.Message)
         Catch ex As Exception
             Throw New Exception(ex.Message)
+        Finally
+            If fileStream IsNot Nothing Then fileStream.Close()
         End Try
     End Sub
 
@@ -480,6 +482,7 @@ Public Class ConversionController
                 line = fileStream.ReadLine
                 If line <> Nothing AndAlso line <> "" AndAlso line.Trim() = "# Author : Northwind Language Group" Then Exit Do
             Loop While line IsNot Nothing
+            fileStream.Close()
             If line <> Nothing AndAlso line <> "" AndAlso line.Trim() = "# Author : Northwind Language Group" Then
                 Return True
             Else

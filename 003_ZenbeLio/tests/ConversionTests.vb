@@ -59,6 +59,36 @@ Public Class ConversionTests
         Assert.Equal(expected, convert(font, legacy))
     End Sub
 
+    ' PO + AA + NIKAHIT merges into NYO only when a vowel or subscript follows the NIKAHIT, which is
+    ' kept when a "J" follows it; FK's SRAK_OM puts its NIKAHIT in the syllable, after a shifter.
+    <Theory>
+    <InlineData("ABC", "BaMk BaMJ", "1796 17B6 17C6 1780 0020 1789 17C6 17D2 1789")>
+    <InlineData("APSARA", "BaMk BaMJ", "1796 17B6 17C6 1780 0020 1789 17C6 17D2 1789")>
+    <InlineData("Bh Battambang", "BaMk BaMJ", "1796 17B6 17C6 1780 0020 1789 17C6 17D2 1789")>
+    <InlineData("VORLEAK", "BaMk BaMJ", "1796 17B6 17C6 1780 0020 1789 17C6 17D2 1789")>
+    <InlineData("Limon S1", "BaMk BaMu", "1796 17B6 17C6 1780 0020 1789 17BB 17C6")>
+    <InlineData("Khek", "BaMk", "1796 17B6 17C6 1780")>
+    <InlineData("FK", "BaMk k" & ChrW(&HED) & """", "1796 17B6 17C6 1780 0020 1780 17C9 17BB 17C6")>
+    Public Sub NikahitAfterPOAndAADecidesTheMerge(ByVal font As String, ByVal legacy As String, ByVal expected As String)
+        Assert.Equal(expected, convert(font, legacy))
+    End Sub
+
+    ' A table may hold blank lines; QU typed as an independent vowel merges with TRIISAP into QUK
+    ' in the engines that step one character per pass.
+    <Fact>
+    Public Sub IndependentQUAndTriisapMergeIntoQUK()
+        Dim path As String = IO.Path.GetTempFileName
+        Try
+            IO.File.WriteAllText(path, "# Author : PAN Localization Cambodia" & vbCrLf & "   " & vbCrLf & "007D 17A7 3" & vbCrLf & "0027 17CA 4" & vbCrLf)
+            For Each scripts As Collection In {New LimonEngine(path).toCSS("}'"), New KhekEngine(path).toCSS("}'"), New FKEngine(path).toCSS("}'")}
+                Assert.Equal(1, scripts.Count)
+                Assert.Equal(&H17A8, DirectCast(scripts(1), KhmerScript).khmerUnicode)
+            Next
+        Finally
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub TableWithoutAuthorLineIsRefused()
         Dim path As String = IO.Path.GetTempFileName
