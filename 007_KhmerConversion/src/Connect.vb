@@ -53,14 +53,17 @@ Public Class Connect
 		RootPath = termArray(0)
 
 		' The converter inherits the host's working directory. It is switched to the install
-		' folder for the launch and put back right afterwards, so the host keeps its own
-		' directory.
+		' folder for the launch and put back right afterwards, even when the launch fails, so
+		' the host keeps its own directory. The path holds spaces, so it is quoted.
 		OrigPath = System.Environment.CurrentDirectory
 		System.Environment.CurrentDirectory = RootPath & "\Program Files\TALRITEC Software\Khmer Unicode Conversion"
 		Path = RootPath & "\Program Files\TALRITEC Software\Khmer Unicode Conversion"
 
-		Shell(Path & "\PublisherConversion.exe", AppWinStyle.NormalFocus)
-		System.Environment.CurrentDirectory = OrigPath
+		Try
+			Shell("""" & Path & "\PublisherConversion.exe""", AppWinStyle.NormalFocus)
+		Finally
+			System.Environment.CurrentDirectory = OrigPath
+		End Try
 	End Sub
 
 	Private Sub BtnPptCon_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles BtnPptCon.Click
@@ -73,8 +76,11 @@ Public Class Connect
 		System.Environment.CurrentDirectory = RootPath & "\Program Files\TALRITEC Software\Khmer Unicode Conversion"
 		Path = RootPath & "\Program Files\TALRITEC Software\Khmer Unicode Conversion"
 
-		Shell(Path & "\PowerPointConversion.exe", AppWinStyle.NormalFocus)
-		System.Environment.CurrentDirectory = OrigPath
+		Try
+			Shell("""" & Path & "\PowerPointConversion.exe""", AppWinStyle.NormalFocus)
+		Finally
+			System.Environment.CurrentDirectory = OrigPath
+		End Try
 	End Sub
 
 	Private Sub BtnWrdCon_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles BtnWrdCon.Click
@@ -87,8 +93,11 @@ Public Class Connect
 		System.Environment.CurrentDirectory = RootPath & "\Program Files\TALRITEC Software\Khmer Unicode Conversion"
 		Path = RootPath & "\Program Files\TALRITEC Software\Khmer Unicode Conversion"
 
-		Shell(Path & "\wordConversion.exe", AppWinStyle.NormalFocus)
-		System.Environment.CurrentDirectory = OrigPath
+		Try
+			Shell("""" & Path & "\wordConversion.exe""", AppWinStyle.NormalFocus)
+		Finally
+			System.Environment.CurrentDirectory = OrigPath
+		End Try
 	End Sub
 
 	Private Sub BtnXslCon_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles BtnXslCon.Click
@@ -101,8 +110,11 @@ Public Class Connect
 		System.Environment.CurrentDirectory = RootPath & "\Program Files\TALRITEC Software\Khmer Unicode Conversion"
 		Path = RootPath & "\Program Files\TALRITEC Software\Khmer Unicode Conversion"
 
-		Shell(Path & "\ExcelConversion.exe", AppWinStyle.NormalFocus)
-		System.Environment.CurrentDirectory = OrigPath
+		Try
+			Shell("""" & Path & "\ExcelConversion.exe""", AppWinStyle.NormalFocus)
+		Finally
+			System.Environment.CurrentDirectory = OrigPath
+		End Try
 	End Sub
 
 	''' <summary>

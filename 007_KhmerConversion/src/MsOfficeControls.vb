@@ -46,7 +46,7 @@ Public Class MsOfficeControls
 		' named menu moves one position right.
 		nex = ObjApp.CommandBars("Menu Bar").Controls(AfterMenu).Index
 		MsCtrlPop = ObjApp.CommandBars("Menu Bar").Controls.Add(Microsoft.Office.Core.MsoControlType.msoControlPopup, , , nex, True)
-		MsCtrlPop.Caption = "&Khmer Tools (TALRITEC)"
+		MsCtrlPop.Caption = ctlname
 		MsCtrlPop.Visible = True
 		MsCtrlPop.Tag = MsCtrlPop.Caption
 
@@ -56,7 +56,7 @@ Public Class MsOfficeControls
 		Dim MsCtrlPop As CommandBarPopup
 
 		MsCtrlPop = ObjApp.CommandBars("Menu Bar").Controls.Add(Microsoft.Office.Core.MsoControlType.msoControlPopup, , , AfterMenu, True)
-		MsCtrlPop.Caption = "&Khmer Tools (TALRITEC)"
+		MsCtrlPop.Caption = ctlname
 		MsCtrlPop.Visible = True
 		MsCtrlPop.Tag = MsCtrlPop.Caption
 

@@ -39,7 +39,7 @@ Public Class ConnectTests
         Dim help As Integer = menuBar.Controls("Help").Index
         Dim bar As New MsOfficeControls(host)
 
-        Dim menu As CommandBarPopup = bar.AddMenu("Help", "Khmer")
+        Dim menu As CommandBarPopup = bar.AddMenu("Help", "&Khmer Tools (TALRITEC)")
         Assert.Equal(help, menu.Index)
         Assert.Equal(help + 1, menuBar.Controls("Help").Index)
         Dim convert As CommandBarButton = bar.AddButtonInMenu(menu, "Convert", "!<KhmerConversion.Connect>")
