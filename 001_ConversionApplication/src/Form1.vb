@@ -59,6 +59,7 @@ Public Class Form1
             ' file depend on the machine's regional settings.
             Dim textReader As New System.IO.StreamReader(fileName, System.Text.Encoding.Default)
             getFileContent = textReader.ReadToEnd()
+            textReader.Close()
             fileReader.Close()
         Catch
             Throw New Exception("The source file does not exist..")
@@ -230,7 +231,7 @@ Public Class Form1
             Dim saveLocation As String
             If tbUniFile.Text <> "" Then
                 saveLocation = tbUniFile.Text
-                SaveFileDialog1.InitialDirectory = tbUniFile.Text
+                SaveFileDialog1.InitialDirectory = System.IO.Path.GetDirectoryName(tbUniFile.Text)
             End If
 
             If SaveFileDialog1.ShowDialog() = DialogResult.Cancel Then

@@ -40,6 +40,16 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub ReadingTheSourceLeavesItClosed()
+        Dim source As String = Path.Combine(folder, "letter.txt")
+        File.WriteAllText(source, "sala")
+        Using f As New Form1()
+            Assert.Equal("sala", GetType(Form1).GetMethod("getFileContent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {source}))
+        End Using
+        File.Open(source, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+    End Sub
+
+    <Fact>
     Public Sub EmptySourceFileWritesNothing()
         Dim source As String = Path.Combine(folder, "empty.txt")
         Dim target As String = Path.Combine(folder, "empty(Unicode).txt")
