@@ -82,7 +82,6 @@ Public Class Automation
             hasActivePresentation = True
         Catch ex As Exception
             MsgBox("No active Powerpoint application", vbInformation, "Northwind Language Lab of Contoso Research")
-            Me.Close()
         End Try
 
         If hasActiveApplication = True Then
@@ -134,7 +133,7 @@ Public Class Automation
                     Me.txtBrowse.Select()
 
                 End Try
-                If Me.txtBrowse.Text.Trim = "" Then
+                If Me.txtBrowse.Text.Trim = "" Or hasActiveApplication = False Then
                     MsgBox("File does not exist." & vbNewLine & "Please select a file and try again!", vbInformation, "Northwind Language Lab")
                     Me.btnBrowse.Select()
                     Me.btnConvert.Text = "To &Unicode"
@@ -148,6 +147,10 @@ Public Class Automation
                     If Me.txtSaveAs.Text.Trim = "" Then
                         MsgBox("Please select the path to Save the converted document.", vbInformation, "Northwind Language Lab")
                         Me.btnSaveAs.Select()
+                        Me.btnConvert.Text = "To &Unicode"
+                        Me.btnBrowse.Enabled = True
+                        Me.btnSaveAs.Enabled = True
+                        Exit Sub
                     Else
                         If hasActivePresentation = True Then
 
@@ -187,7 +190,7 @@ Public Class Automation
                                     Me.txtBrowse.Text = Me.txtSaveAs.Text
                                     Me.Close()
                                 Catch ex As Exception
-
+                                    MsgBox(ex.Message & vbNewLine & "Exception Source: " & ex.Source, vbInformation, "Northwind Language Lab")
                                 End Try
                             Else
                                 Try
@@ -218,7 +221,7 @@ Public Class Automation
                                     myPresent.Save()
 
                                 Catch ex As Exception
-
+                                    MsgBox(ex.Message & vbNewLine & "Exception Source: " & ex.Source, vbInformation, "Northwind Language Lab")
                                 End Try
                             End If
                         End If
@@ -246,7 +249,7 @@ Public Class Automation
     Private Sub Automation_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         ' This block runs only when the caption equals this exact text and the bar is below its
         ' maximum of 1000.
-        If Me.PBar.Value < 1000 And Me.btnConvert.Text.ToString = "Stop Conversion Process" Then
+        If Me.PBar.Value < 1000 And Me.btnConvert.Text.ToString = "&Stop Process" Then
             Try
                 myPresent.Save()
                 myPresent.Close()

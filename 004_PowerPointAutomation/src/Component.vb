@@ -143,6 +143,7 @@ Module Component
             pForm.txtBrowse.Text = ""
             pForm.txtSaveAs.Text = ""
         Catch ex As Exception
+            MsgBox(ex.Message & vbNewLine & "Exception Source: " & ex.Source, MsgBoxStyle.Critical, "Khmer Unicode Converter")
             pForm.txtBrowse.Text = ""
             pForm.txtSaveAs.Text = ""
             pForm.btnConvert.Text = "To Unicode"
@@ -200,14 +201,14 @@ Module Component
                     System.Windows.Forms.Application.DoEvents()
                     If terminator Then Exit Function
                 Next
-            Case "Khek"
-                ' / for sequencing font of Khek series'
+            Case "Khek", "FK1", "FK2", "APSA", "NORL", "Bhat", "Shie", "VORL"
+                ' / for sequencing font of Khek, FK, APSARA, NORLEAK, Battambang, Siemreap and VORLEAK series'
                 _toFontName = generateFontName(pTextRange.Characters(_to, 1).Font.Name)
                 For _to = pIndexFrom + 1 To pTextRange.Length
                     With pTextRange.Characters(_to, 1)
                         If .Text = vbCr Or .Text = vbTab Then Return _to - pIndexFrom ' cariage return'
                         If generateFontName(.Font.Name) <> _toFontName Then Return _to - pIndexFrom
-                        If Left(.Font.Name, 5) <> "Khek " Then Return _to - pIndexFrom
+                        If Left(.Font.Name, 4) <> Left(_pFontName, 4) Then Return _to - pIndexFrom
                         If .Font.Color.RGB <> _pFontColor Or .Font.Bold <> _pFontBand(0) Or .Font.Italic <> _pFontBand(1) Or .Font.Underline <> _pFontBand(2) Or .Font.Superscript <> _pFontBand(3) Or .Font.Subscript <> _pFontBand(4) Then Return _to - pIndexFrom
                     End With
                     System.Windows.Forms.Application.DoEvents()
@@ -221,8 +222,8 @@ Module Component
 
     ''' <summary>
     ''' Maps a legacy font name to Khmer Mool1 or Khmer Chrieng1; other names come back unchanged. A
-    ''' Limo, ABC- or Khek name that matches no inner case returns Nothing, as does a call made
-    ''' after stopping.
+    ''' Limo, ABC- or Khek name that matches no inner case returns Khmer Chrieng1; a call made after
+    ''' stopping returns Nothing.
     ''' </summary>
     Public Function generateFontName(ByVal pfontname As String) As String
         Dim ShortString As String
@@ -265,6 +266,7 @@ Module Component
         Else
             Return pfontname
         End If
+        Return "Khmer Chrieng1"
     End Function
 
     ''' <summary>

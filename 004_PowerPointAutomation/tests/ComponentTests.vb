@@ -51,6 +51,7 @@ Public Class ComponentTests
     <InlineData("<run font='ABC-TEXT-05'>ka</run><run font='ABC-TEXT-05' bold='1'>K</run>", 2)>
     <InlineData("<run font='Khek Riel'>ka&#xD;K</run>", 2)>
     <InlineData("<run font='Limon S1'>ka</run><run font='Limon S2'>K</run>", 3)>
+    <InlineData("<run font='FK1'>ka</run><run font='Arial'>K</run>", 2)>
     Public Sub SLengthEndsARunWhereItsFormatOrParagraphEnds(ByVal runs As String, ByVal expected As Integer)
         Dim text As PowerPoint.TextRange = Open("runs.ppt", "<shape><text>" & runs & "</text></shape>").Slides(1).Shapes(1).TextFrame.TextRange
         Assert.Equal(expected, SLength(text, 1))
@@ -58,7 +59,7 @@ Public Class ComponentTests
 
     <Fact>
     Public Sub GenerateFontNameMapsLegacyNamesToTheStandardFonts()
-        For Each name As String In {"Limon S1", "ABC-TEXT-05", "Khek Sovannak", "FK1"}
+        For Each name As String In {"Limon S1", "ABC-TEXT-05", "Khek Sovannak", "Khek Angkor", "FK1"}
             Assert.Equal("Khmer Chrieng1", generateFontName(name))
         Next
         For Each name As String In {"Limon F2", "Limon R1", "ABC-FANC-01", "Khek Mool", "FK2"}
@@ -72,5 +73,60 @@ Public Class ComponentTests
         Assert.False(ifKhmerfont("Arial"))
         Assert.False(ifKhmerfont("Khmer Mool1"))
         Assert.True(ifKhmerfont("ABCTEXT1"))
+    End Sub
+
+    ' Shows the window, answering what its load says, and fills the paths as Browse does.
+    Private Function Window(ByVal source As String, ByVal target As String) As Automation
+        Window = New Automation()
+        Answering(AddressOf Window.Show)
+        hasActiveApplication = True
+        hasActivePresentation = True
+        Window.txtBrowse.Text = source
+        Window.txtSaveAs.Text = target
+    End Function
+
+    ' Without a running PowerPoint the window stays open for Browse, and a Convert refused for want
+    ' of a browsed file or of a target leaves it open to pick one.
+    <Theory>
+    <InlineData(False, "deck(Unicode).ppt")>
+    <InlineData(True, "")>
+    Public Sub RefusedConvertLeavesTheWindowOpen(ByVal browsed As Boolean, ByVal target As String)
+        Dim f As Automation = Window(Path.Combine(folder, "deck.ppt"), target)
+        hasActiveApplication = browsed
+        Answering(AddressOf f.btnConvert.PerformClick)
+        Assert.True(f.Visible)
+        Assert.Equal("To &Unicode", f.btnConvert.Text)
+        f.Dispose()
+    End Sub
+
+    ' A copy that can't be written is reported, for the running PowerPoint's presentation and for a
+    ' browsed file alike.
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub ConvertReportsACopyThatCannotBeWritten(ByVal running As Boolean)
+        Dim deck As String = Path.Combine(folder, "deck.ppt")
+        IO.File.WriteAllText(deck, "<presentation><master/><slide/></presentation>")
+        If running Then Environment.SetEnvironmentVariable("OFFICE_DOCUMENT", deck)
+        Try
+            Dim f As Automation = Window(deck, Path.Combine(folder, "missing", "deck(Unicode).ppt"))
+            Assert.Contains("missing", Answering(AddressOf f.btnConvert.PerformClick))
+            f.Dispose()
+        Finally
+            Environment.SetEnvironmentVariable("OFFICE_DOCUMENT", Nothing)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StoppingSavesAndClosesThePresentation()
+        Dim app As New PowerPoint.ApplicationClass
+        myApp = app
+        myPresent = app.Presentations.Open(Open("stop.ppt", "").FullName)
+        Dim f As Automation = Window(myPresent.FullName, "")
+        ' The caption a running conversion shows; pressing it stops and closes the window.
+        f.btnConvert.Text = "&Stop Process"
+        Answering(AddressOf f.btnConvert.PerformClick)
+        terminator = False
+        Assert.Equal(0, app.Presentations.Count)
     End Sub
 End Class
