@@ -137,13 +137,14 @@ Public Class Form1
                 xlBook.SaveAs(txtSaveAs.Text, _
                     AccessMode:=Excel.XlSaveAsAccessMode.xlNoChange)
             End If
-            ' Failures while reopening are ignored, so conversion runs on whatever xlBook is at
-            ' this point.
+            ' A failure after the copy is open is ignored. If the copy itself can't be opened,
+            ' xlBook may still be the source, so the error is passed on and nothing is converted.
             Try
                 xlApp.Visible = False
                 xlBook = xlApp.Workbooks.Open(txtSaveAs.Text)
                 xlApp.Range("A1").Activate()
             Catch exc As Exception
+                If xlBook.FullName <> txtSaveAs.Text Then Throw
             End Try
             Call ShapeModule.ConvertExcel(xlApp, xlBook)
             MsgBox("Text has already converted into Khmer Unicode", MsgBoxStyle.Information, "Unicode Converter Project (UCP)")
@@ -159,6 +160,8 @@ Public Class Form1
             ' Closing raises Form1_Closed, which shows Excel again and ends the process.
             Me.Close()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Unicode Converter Project (UCP)")
+            If Not xlApp Is Nothing Then xlApp.Visible = True
         End Try
 
     End Sub
@@ -212,6 +215,11 @@ Public Class Form1
                 End
             End If
         Catch LaunchException As Exception
+            ' GetObject throws, rather than returning Nothing, when no Excel is running.
+            If xlApp Is Nothing Then
+                MsgBox("No active Excel application", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Unicode Converter Project (UCP)")
+                End
+            End If
             Throw (New Exception(LaunchException.Message))
         End Try
 

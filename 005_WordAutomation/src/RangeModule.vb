@@ -60,12 +60,12 @@ Module RangeModule
 
                                 If Not IsNumeric(curCell.Value) Then
                                     Try
-                                        Dim charCount As Integer = curCell.Characters.Count
                                         Dim charFrom As Integer = 1
 
-                                        ' The upper bound charCount is read once, before any run
-                                        ' is rewritten.
-                                        For i = charFrom To charCount
+                                        ' The count is read again on each pass, because a
+                                        ' rewritten run can make the text longer or shorter.
+                                        i = charFrom
+                                        Do While i <= curCell.Characters.Count
                                             ' AscW gives the UTF-16 code as a number, here kept as
                                             ' text. Codes 1000 to 9999 have four digits and are
                                             ' skipped, and that range holds the Unicode Khmer
@@ -81,9 +81,10 @@ Module RangeModule
 
                                                     ' This is the length of the run from i that shares
                                                     ' the target font, colour, bold, italic and
-                                                    ' underline. It is at least 1.
+                                                    ' underline. It is at least 1. It can hold several
+                                                    ' sizes, so the size is read from its first character.
                                                     lengthEndIndex = SLength(curCell, i)
-                                                    arrconverted = getConvertedString(curCell.Characters(i, lengthEndIndex).Text, curCell.Characters(i, lengthEndIndex).Font.Name, curCell.Characters(i, lengthEndIndex).Font.Size)
+                                                    arrconverted = getConvertedString(curCell.Characters(i, lengthEndIndex).Text, curCell.Characters(i, lengthEndIndex).Font.Name, curCell.Characters(i, 1).Font.Size)
 
                                                     Try
                                                         ' A run that fails to write is ignored and the scan
@@ -96,11 +97,12 @@ Module RangeModule
                                                     ' length can differ from lengthEndIndex, so the old
                                                     ' length cannot be used. For example, a 5-character
                                                     ' run at i = 3 that becomes 4 characters gives i =
-                                                    ' 6, and Next goes on at 7.
+                                                    ' 6, and the loop goes on at 7.
                                                     i = i + arrconverted(0).Length - 1
                                                 End If
                                             End If
-                                        Next
+                                            i = i + 1
+                                        Loop
                                     Catch
 
                                     End Try
@@ -113,7 +115,7 @@ Module RangeModule
                     End If
                     LastCellRowCount = LastCellRowCount + 1
                     Form1.progBar.Value = Form1.progBar.Value + 1
-                Loop While curCell.Address <> firstAddress And Not curCell Is Nothing
+                Loop While Not curCell Is Nothing AndAlso curCell.Address <> firstAddress
                 arrconverted = Nothing
             End If
             ' Cells that Find skipped, such as blanks, are added in one step so the bar reaches

@@ -46,6 +46,7 @@ Module ShapeModule
             Dim sprocess As String
             Dim dib, indexcolor As Integer
             Form1.progBar.Minimum = 0
+            Form1.progBar.Value = 0
             ' One step per sheet-level shape and per used cell. Shapes inside charts are not
             ' counted.
             Form1.progBar.Maximum = getMaxProgBar(xlapp, xlbook)
@@ -65,9 +66,8 @@ Module ShapeModule
                         Application.DoEvents()
                         ' The shape kind comes from the first four letters of its default name,
                         ' such as "TextBox 1" or "Rectangle 2". Renamed shapes fall to Case Else
-                        ' and are skipped. A name shorter than four characters throws and ends the
-                        ' whole conversion.
-                        Select Case sprocess.Substring(0, 4)
+                        ' and are skipped, as are names shorter than four characters.
+                        Select Case Strings.Left(sprocess, 4)
                             Case Is = "Word"
 
                                 getWordArt(xlshape)
@@ -95,7 +95,10 @@ Module ShapeModule
 
                                     Application.DoEvents()
 
-                                    getConvertedString(xlshape.TextFrame.Characters.Text, xlshape.TextFrame.Characters.Font.Name, xlshape.TextFrame.Characters.Font.Size)
+                                    ' The text can hold several sizes, and the new text takes the
+                                    ' format of its first character, so that character's size is
+                                    ' used.
+                                    getConvertedString(xlshape.TextFrame.Characters.Text, xlshape.TextFrame.Characters.Font.Name, xlshape.TextFrame.Characters(1, 1).Font.Size)
 
                                     Try
 
@@ -116,7 +119,8 @@ Module ShapeModule
                                 ' and the shape keeps whatever was converted so far.
                                 Try
 
-                                    For i = 1 To xlshape.TextFrame.Characters.Count
+                                    i = 1
+                                    Do While i <= xlshape.TextFrame.Characters.Count
 
                                         ' Only the first character decides whether a run is
                                         ' converted.
@@ -130,7 +134,7 @@ Module ShapeModule
                                             ' be reapplied to the new run.
                                             indexcolor = xlshape.TextFrame.Characters(i, length).Font.ColorIndex
 
-                                            getConvertedString(xlshape.TextFrame.Characters(i, length).Text, xlshape.TextFrame.Characters(i, length).Font.Name, xlshape.TextFrame.Characters(i, length).Font.Size)
+                                            getConvertedString(xlshape.TextFrame.Characters(i, length).Text, xlshape.TextFrame.Characters(i, length).Font.Name, xlshape.TextFrame.Characters(i, 1).Font.Size)
 
 
                                             Try
@@ -152,14 +156,16 @@ Module ShapeModule
 
                                             End If
 
-                                            ' Assigning the loop counter here sets where the next
-                                            ' pass starts, since Next adds 1 to this value.
-                                            i = arrConvertedstr(0).Length
+                                            ' Moves i to the last character of the new run, which
+                                            ' can be longer or shorter than the old one, and the
+                                            ' loop goes on after it.
+                                            i = i + arrConvertedstr(0).Length - 1
 
                                         End If
 
 
-                                    Next
+                                        i = i + 1
+                                    Loop
 
                                 Catch
 
@@ -196,7 +202,7 @@ Module ShapeModule
 
                 Next
                 xlshape = Nothing
-                arrConvertedstr = Nothing
+                ReDim arrConvertedstr(2)
             End If
 
         Catch ex As Exception
@@ -472,7 +478,7 @@ Module ShapeModule
 
                 sprocess = xlshape.Name.ToString()
                 Application.DoEvents()
-                Select Case sprocess.Substring(0, 4)
+                Select Case Strings.Left(sprocess, 4)
                     Case Is = "Word"
 
                         getWordArt(xlshape)
@@ -494,7 +500,7 @@ Module ShapeModule
                     If Not IsDBNull(xlshape.TextFrame.Characters.Font.Name) Then
                         If IsKhmerFont(xlshape.TextFrame.Characters.Font.Name) Then
 
-                            getConvertedString(xlshape.TextFrame.Characters.Text, xlshape.TextFrame.Characters.Font.Name, xlshape.TextFrame.Characters.Font.Size)
+                            getConvertedString(xlshape.TextFrame.Characters.Text, xlshape.TextFrame.Characters.Font.Name, xlshape.TextFrame.Characters(1, 1).Font.Size)
 
                             Try
 
@@ -514,7 +520,8 @@ Module ShapeModule
 
                         Try
 
-                            For i = 1 To xlshape.TextFrame.Characters.Count
+                            i = 1
+                            Do While i <= xlshape.TextFrame.Characters.Count
 
                                 If IsKhmerFont(xlshape.TextFrame.Characters(i, 1).Font.Name) Then
 
@@ -524,7 +531,7 @@ Module ShapeModule
 
                                     indexcolor = xlshape.TextFrame.Characters(i, length).Font.ColorIndex
 
-                                    getConvertedString(xlshape.TextFrame.Characters(i, length).Text, xlshape.TextFrame.Characters(i, length).Font.Name, xlshape.TextFrame.Characters(i, length).Font.Size)
+                                    getConvertedString(xlshape.TextFrame.Characters(i, length).Text, xlshape.TextFrame.Characters(i, length).Font.Name, xlshape.TextFrame.Characters(i, 1).Font.Size)
 
                                     Try
 
@@ -543,12 +550,13 @@ Module ShapeModule
 
                                     End If
 
-                                    i = arrConvertedstr(0).Length
+                                    i = i + arrConvertedstr(0).Length - 1
 
                                 End If
 
 
-                            Next
+                                i = i + 1
+                            Loop
                         Catch
 
                         End Try
@@ -657,7 +665,7 @@ Module ShapeModule
 
                         Application.DoEvents()
 
-                        getConvertedString(objchart.Text, objchart.Font.Name, objchart.Font.Size)
+                        getConvertedString(objchart.Text, objchart.Font.Name, objchart.Characters(1, 1).Font.Size)
 
                         objchart.Text = arrConvertedstr(0)
 
@@ -676,7 +684,8 @@ Module ShapeModule
                 Else
                     Try
 
-                        For i = 1 To objchart.Characters.Count
+                        i = 1
+                        Do While i <= objchart.Characters.Count
 
                             If IsKhmerFont(objchart.Characters(i, 1).Font.Name) Then
 
@@ -685,7 +694,7 @@ Module ShapeModule
                                 length = SLength(objchart, i)
 
 
-                                getConvertedString(objchart.Characters(i, length).Text, objchart.Characters(i, length).Font.Name, objchart.Characters(i, length).Font.Size)
+                                getConvertedString(objchart.Characters(i, length).Text, objchart.Characters(i, length).Font.Name, objchart.Characters(i, 1).Font.Size)
 
                                 objchart.Characters(i, length).Text = arrConvertedstr(0)
 
@@ -699,11 +708,12 @@ Module ShapeModule
 
                                 End If
 
-                                i = arrConvertedstr(0).Length
+                                i = i + arrConvertedstr(0).Length - 1
                             End If
 
 
-                        Next
+                            i = i + 1
+                        Loop
 
 
                     Catch

@@ -62,6 +62,53 @@ Public Class ExcelConversionTests
         Assert.Equal("Khmer Chrieng1 12: " & ka, Runs(sheet.Element("chart").Element("title")))
     End Sub
 
+    ' Converts a workbook whose sheet holds xml and answers the runs of the element holding the first run.
+    Private Function Converted(ByVal xml As String) As String
+        Dim app As Excel.Application = Nothing
+        Dim book As Excel.Workbook = Open(xml, app)
+        Form1.ConvertToUnicode = New ZenbeLio.ConversionController()
+        ShapeModule.ConvertExcel(app, book)
+        book.Save()
+        Return Runs(XElement.Load(book.FullName).Descendants("run").First().Parent)
+    End Function
+
+    ' Each case converts two workbooks in one session, and the second must convert as the first.
+    <Theory>
+    <InlineData("<cell address=""A1"">{0}</cell>")>
+    <InlineData("<shape name=""TextBox 1"">{0}</shape>")>
+    <InlineData("<chart><title>{0}</title></chart>")>
+    <InlineData("<chart><shape name=""TextBox 1"">{0}</shape></chart>")>
+    Public Sub ConvertsEveryRunOfCellsShapesAndChartTexts(ByVal holder As String)
+        ' &#xCB; becomes five characters, so the run after it lies beyond the old length.
+        Assert.Equal("Khmer Chrieng1 10: " & ChrW(&H1781) & ChrW(&H17D2) & ChrW(&H1789) & ChrW(&H17BB) & ChrW(&H17C6) & " | Arial 10: A | Khmer Chrieng1 10: " & ChrW(&H1780),
+                     Converted(String.Format(holder, "<run font=""Limon S1"" size=""20"">&#xCB;</run><run font=""Arial"" size=""10"">A</run><run font=""Limon S1"" size=""20"">k</run>")))
+        ' One legacy font in two sizes: the text takes the first one's.
+        Assert.Equal("Khmer Chrieng1 10: " & ka, Converted(String.Format(holder, "<run font=""Limon S1"" size=""20"">k</run><run font=""Limon S1"" size=""24"">a</run>")))
+    End Sub
+
+    ' Presses To Unicode on a form that found no running Excel, answering each box; returns the last message shown.
+    Private Function Press(ByVal source As String, ByVal copy As String) As String
+        Dim form As New Form1()
+        form.txtBrowse.Text = source
+        form.txtSaveAs.Text = copy
+        Return Answering(Sub() GetType(Form1).GetMethod("btnConvert_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {Nothing, EventArgs.Empty}))
+    End Function
+
+    <Fact>
+    Public Sub AFailedConversionIsReportedAndLeavesTheSourceAsItWas()
+        Dim source As String = Path.Combine(folder, "book.xls"), copy As String = Path.Combine(folder, "book(Unicode).xls")
+        Dim xml As String = "<workbook><sheet protect=""{0}""><cell address=""A1""><run font=""Limon S1"" size=""20"">ka</run></cell></sheet></workbook>"
+        Form1.ConvertToUnicode = New ZenbeLio.ConversionController()
+        File.WriteAllText(source, String.Format(xml, "secret"))
+        Assert.Equal("The password you supplied is not correct.", Press(source, copy))
+        ' The copy is there now (overwriting it is agreed to) and another program holds it open, not to be read.
+        File.WriteAllText(source, String.Format(xml, ""))
+        Using New FileStream(copy, FileMode.Open, FileAccess.Read, FileShare.Write)
+            Assert.StartsWith("Sharing violation", Press(source, copy))
+        End Using
+        Assert.Equal(String.Format(xml, ""), File.ReadAllText(source))
+    End Sub
+
     <Fact>
     Public Sub GenerateSizeHalvesOrScalesButNeverBelowEight()
         Assert.Equal(10.0, RangeModule.GenerateSize("Limon S1", 20))
