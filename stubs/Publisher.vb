@@ -54,6 +54,12 @@ Namespace Microsoft.Office.Interop.Publisher
             Open(fileName)
         End Sub
 
+        ''' <summary>Ends the application: its documents close unsaved.</summary>
+        Public Sub Quit()
+            docs.List.Clear()
+            active = Nothing
+        End Sub
+
         Friend Sub Closed(ByVal d As Document)
             docs.List.Remove(d)
             If active Is d Then active = If(docs.Count > 0, docs(docs.Count), Nothing)

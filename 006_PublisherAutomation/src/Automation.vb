@@ -123,9 +123,12 @@ Public Class Automation
         End If
     End Sub
 
+    ' The Publisher that Convert started when none was running, if any.
+    Private startedPublisher As Publisher.Application
+
     ' The Function when the Form is About to close +++++++++++++++++++++++++++++++++++++
     Private Sub Automation_Closed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Closed
-        If PBar.Value < 1000 And btnConvert.Text.ToString() = "Stop Conversion Process" Then
+        If PBar.Value < 1000 And btnConvert.Text.ToString() = "&Stop Process" Then
             Try
                 myDocument.Save()
                 myDocument.Close()
@@ -133,8 +136,9 @@ Public Class Automation
 
             End Try
         End If
-        ' Dropping the reference and collecting lets the runtime release its COM reference to
-        ' Publisher.
+        ' A Publisher that the Convert button started is told to quit. Dropping the reference and
+        ' collecting lets the runtime release its COM reference to Publisher.
+        If Not startedPublisher Is Nothing Then startedPublisher.Quit()
         myPublisher = Nothing
         GC.Collect()
     End Sub
@@ -160,6 +164,7 @@ Public Class Automation
                     hasActiveDocument = True
                 Catch exp As Exception
                     myPublisher = New Publisher.ApplicationClass
+                    startedPublisher = myPublisher
                     txtBrowse.Select()
                 End Try
 
@@ -195,10 +200,10 @@ Public Class Automation
                                             Exit Sub
                                         End If
                                     End If
-                                    ' Any open document already at the target path is closed
+                                    ' Any other open document already at the target path is closed
                                     ' first, so the copy is not saved over a file Publisher still
                                     ' holds open.
-                                    If ExistsDocument(txtSaveAs.Text.ToString()) Then
+                                    If ExistsDocument(txtSaveAs.Text.ToString()) AndAlso txtSaveAs.Text <> txtBrowse.Text Then
                                         myPublisher.Documents.Item(GetIndexOf(txtSaveAs.Text.ToString())).Close()
                                     End If
                                     ' Saving as the target before converting makes every later
@@ -215,12 +220,14 @@ Public Class Automation
                                     ' closes the form.
                                     Me.Close()
                                 Catch exp As Exception
+                                    MsgBox(exp.Message + vbCrLf + "Exception Source: " + exp.Source, MsgBoxStyle.Critical, "Script Tools Group")
                                 End Try
                             Else
                                 Try
                                     myDocument = myPublisher.Open(txtBrowse.Text.ToString(), False, -1, 1)
                                     If System.IO.File.Exists(txtSaveAs.Text.ToString()) Then
                                         If MsgBox("The file [" + txtSaveAs.Text.ToString() + "] already exists," + vbCrLf + "Do you want to over wirte this file?", MsgBoxStyle.YesNo, "Script Tools Group") = MsgBoxResult.No Then
+                                            myDocument.Close()
                                             btnConvert.Text = "To &Unicode"
                                             btnBrowse.Enabled = True
                                             btnSaveAs.Enabled = True
@@ -229,7 +236,7 @@ Public Class Automation
                                             Exit Sub
                                         End If
                                     End If
-                                    If ExistsDocument(txtSaveAs.Text.ToString()) Then
+                                    If ExistsDocument(txtSaveAs.Text.ToString()) AndAlso txtSaveAs.Text <> txtBrowse.Text Then
                                         myPublisher.Documents.Item(GetIndexOf(txtSaveAs.Text.ToString())).Close()
                                     End If
                                     ' Saving as the target before converting makes every later
@@ -242,6 +249,7 @@ Public Class Automation
                                     txtBrowse.Text = txtSaveAs.Text
                                     myDocument.Close()
                                 Catch exp As Exception
+                                    MsgBox(exp.Message + vbCrLf + "Exception Source: " + exp.Source, MsgBoxStyle.Critical, "Script Tools Group")
                                 End Try
                             End If
                         End If

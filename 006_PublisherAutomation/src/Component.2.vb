@@ -8,7 +8,7 @@ Partial Public Module Component
 
     Public Function CheckInInlines(ByVal jumpString As String) As Boolean
         Dim myPattern As String
-        myPattern = "\pict\picbmp\picw\pich"
+        myPattern = "\\pict\\picbmp\\picw\\pich"
         Return Regex.IsMatch(jumpString, myPattern)
     End Function
 

@@ -182,9 +182,11 @@ Partial Module Component
             myPublisher.ScreenUpdating = True
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Unicode Converter")
             pForm.txtBrowse.Text = ""
             pForm.txtSaveAs.Text = ""
             pForm.btnConvert.Text = "To &Unicode"
+            myPublisher.ScreenUpdating = True
 
         End Try
 
@@ -291,9 +293,7 @@ Partial Module Component
                             strFSNonUnicode.fontName = objTemp.Font.Name
                             strFSUnicode = ConvertToUnicode.toUnicode(strFSNonUnicode)
 
-                            ' The size is taken from the first character of the whole cell, not
-                            ' from the run being converted.
-                            objTemp.Font.Size = generateFontSize(cTemp.TextRange)
+                            objTemp.Font.Size = generateFontSize(objTemp)
                             objTemp.Font.SizeBi = objTemp.Font.Size
                             fontName = generateFontName(objTemp.Font.Name)
                             objTemp.Font.Name = fontName
@@ -414,7 +414,7 @@ Partial Module Component
                     iChars += 1
                 End While
 
-            ElseIf tempString = "Khek" Then '== Khek... *************
+            ElseIf ifKhmerfont(.Font.Name) Then '== Khek..., FK1, FK2, ABCText, ABCHead, ABCFanc *************
                 fFontName = generateFontName(.Font.Name)
                 iChars += 1
                 While iChars <= parText.Length
@@ -425,7 +425,7 @@ Partial Module Component
 
                         If Not fFontName = generateFontName(.Font.Name) Then
                             Return iChars - parIndexFrom
-                        ElseIf Not Left(.Font.Name, 4) = "Khek" Then
+                        ElseIf Not Left(.Font.Name, 4) = tempString Then
                             Return iChars - parIndexFrom
                         End If
 
@@ -450,8 +450,8 @@ Partial Module Component
 
     ''' <summary>
     ''' Maps a legacy font name to one of two Unicode fonts. The prefix tests here ignore case,
-    ''' while ifKhmerfont and SLength compare case-sensitively. Returns Nothing for an unlisted name
-    ''' in a known family, and when Terminate is set.
+    ''' while ifKhmerfont and SLength compare case-sensitively. An unlisted name in a known family
+    ''' maps to Khmer Chrieng1. Returns Nothing when Terminate is set.
     ''' </summary>
     Public Function generateFontName(ByVal pfontname As String) As String
         System.Windows.Forms.Application.DoEvents()
@@ -490,7 +490,7 @@ Partial Module Component
                 End If
 
             ElseIf fontNameTemp = "KHEK" Then '== KHEK.. 
-                ' Only these exact full names map; other Khek names fall through.
+                ' Only these exact full names map here; other Khek names fall through to Khmer Chrieng1.
                 Dim strNameTemp As String = pfontname.ToUpper()
                 If strNameTemp = "KHEK HUYSAVY" OrElse _
                 strNameTemp = "KHEK MOOL" OrElse _
@@ -518,6 +518,7 @@ Partial Module Component
                 Return pfontname
             End If
         End If
+        Return "Khmer Chrieng1"
 
     End Function
 

@@ -53,6 +53,7 @@ Public Class ComponentTests
     <InlineData("<run font=""Limon S1"">ka</run><run font=""Limon S1"" color=""255"">K</run>", 2)>
     <InlineData("<run font=""Limon S1"">ka&#xD;K</run>", 2)>
     <InlineData("<run font=""Limon S1"">kaK</run>", 3)>
+    <InlineData("<run font=""FK1"">ka</run><run font=""Arial"">K</run>", 2)>
     Public Sub SLengthEndsRunAtFontColourOrCarriageReturn(ByVal runs As String, ByVal expected As Integer)
         Dim text As Pub.TextRange = Range(runs)
         Assert.Equal(expected, Component.SLength(text, 1))
@@ -69,6 +70,23 @@ Public Class ComponentTests
         Assert.Equal(expected, Component.generateFontSize(Range("<run font=""" & font & """ size=""20"">ka</run>")))
     End Sub
 
+    ' A legacy run after other text in a table cell is sized by its own font.
+    <Fact>
+    Public Sub ConvertInShapeSizesCellRunByItsFont()
+        Dim table As Pub.Shape = Open("<page><table><row><cell><run font=""Arial"" size=""20"">A</run><run font=""Limon S1"" size=""20"">ka</run></cell></row></table></page>").Pages(1).Shapes(1)
+        Component.ConvertToUnicode = New ZenbeLio.ConversionController()
+        Component.ConvertInShape(table)
+        Assert.Equal(10.0F, table.Table.Cells(-1, -1, -1, -1)(1).TextRange.Characters(2, 1).Font.Size)
+    End Sub
+
+    ' A legacy name that no list holds still gets a Unicode font.
+    <Theory>
+    <InlineData("Khek Bokor")>
+    <InlineData("Limon X1")>
+    Public Sub GenerateFontNameMapsUnlistedLegacyNames(ByVal font As String)
+        Assert.Equal("Khmer Chrieng1", Component.generateFontName(font))
+    End Sub
+
     <Theory>
     <InlineData("FK2", True)>
     <InlineData("Limon S1", True)>
@@ -79,5 +97,24 @@ Public Class ComponentTests
     <InlineData(Nothing, False)>
     Public Sub IfKhmerfontKnowsLegacyFonts(ByVal font As String, ByVal expected As Boolean)
         Assert.Equal(expected, Component.ifKhmerfont(font))
+    End Sub
+
+    <Fact>
+    Public Sub CheckInInlinesFindsPictureMarkers()
+        Assert.Equal({True, False}, {Component.CheckInInlines("{\pict\picbmp\picw\pich 0a0b}"), Component.CheckInInlines("ka eKa")})
+    End Sub
+
+    ' A source that can't be opened, or a copy that can't be saved into a folder that is gone, is reported.
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub ConvertButtonReportsFailure(ByVal running As Boolean)
+        Environment.SetEnvironmentVariable("OFFICE_DOCUMENT", Open("").FullName)
+        Dim form As New Automation()
+        form.Show()
+        IO.File.WriteAllText(Path.Combine(folder, "empty.pub"), "")
+        If Not running Then form.txtBrowse.Text = Path.Combine(folder, "empty.pub")
+        form.txtSaveAs.Text = Path.Combine(folder, "gone", "report(Unicode).pub")
+        Assert.NotNull(Answering(AddressOf form.btnConvert.PerformClick))
     End Sub
 End Class
