@@ -126,11 +126,10 @@ Public Class ABCEngine
                 If (i - 1) >= 0 Then
 
                     Dim branch As UnicodeWithType = eng.getUnicode(str(i - 1))
-                    Dim bCodeAtiBranch As Integer = branch.code
 
                     ' The previous character counts as a separator if its mapped code is 32
                     ' (space) or it is a literal space or tab.
-                    If bCodeAtiBranch = 32 OrElse str(i - 1) = " "c OrElse str(i - 1) = ChrW(9) Then
+                    If branch.code = 32 OrElse str(i - 1) = " "c OrElse str(i - 1) = ChrW(9) Then
 
                         khmerArray.Add(New VariousSign(VariousSignSet.CAMNU_PII_KUUK))
                         i += 1
@@ -368,16 +367,16 @@ Public Class ABCEngine
         Try
             If i < (str.Length - 1) Then
 
-                Dim branch As UnicodeWithType = eng.getUnicode(str(i + 1I))
+                Dim branch As UnicodeWithType = eng.getUnicode(str(i + 1))
 
                 If branch.code = ConsonantSet.NYO AndAlso branch.type = KhmerScriptSet.SOUTH_SUBSCRIPT Then
-                    i += 2I
+                    i += 2
 
                     Return New UnicodeWithType(IndependentVowelSet.RY, KhmerScriptSet.INDEPENDENT_SCRIPT)
                 End If
             End If
 
-            i += 1I
+            i += 1
 
             Return khmerUni
 
@@ -390,13 +389,13 @@ Public Class ABCEngine
         Try
 
             If i < (str.Length - 1) Then
-                Dim branch As UnicodeWithType = eng.getUnicode(str(i + 1L))
+                Dim branch As UnicodeWithType = eng.getUnicode(str(i + 1))
 
                 ' Only the code is compared, so any character mapped to the TRIISAP code turns QU
                 ' into QUK, whatever its type.
                 If branch.code = ConsonantShifterSet.TRIISAP Then
 
-                    i += 2L
+                    i += 2
 
                     Return New UnicodeWithType(IndependentVowelSet.QUK, KhmerScriptSet.INDEPENDENT_SCRIPT)
                 End If

@@ -49,7 +49,7 @@ Public Class BattSiemEngine
         Dim KhmerCssScripts As New Collection
         Dim i As Long = 0
         Dim khmerUniChar As UnicodeWithType
-        Dim nextUniChar As UnicodeWithType
+        Dim checkedUniChar As UnicodeWithType
         Dim khmerScript As KhmerScript
 
         Try
@@ -69,11 +69,11 @@ Public Class BattSiemEngine
                         catchIndependentScriptCase(khmerUniChar, KhmerCssScripts, str, i)
                     Else
                         'Check for special cases like QU, BA, PO,....
-                        nextUniChar = catchSpecialCases(khmerUniChar, str, i)
+                        checkedUniChar = catchSpecialCases(khmerUniChar, str, i)
                         ' getKhmerScript returns Nothing for an unmapped type, and that Nothing is
                         ' added to the collection as an item. Consumers must therefore allow null
                         ' entries.
-                        khmerScript = getKhmerScript(nextUniChar)
+                        khmerScript = getKhmerScript(checkedUniChar)
                         KhmerCssScripts.Add(khmerScript)
                     End If
                 End If
@@ -168,7 +168,7 @@ Public Class BattSiemEngine
     ''' <remarks></remarks>
     Private Sub catchIndependentScriptCase(ByVal khmerUni As UnicodeWithType, ByRef khmerArray As Collection, ByVal str As String, ByRef i As Long)
         Dim khmerScript As KhmerScript
-        Dim nextUniChar As UnicodeWithType
+        Dim checkedUniChar As UnicodeWithType
         Dim prevUni As UnicodeWithType
 
         Try
@@ -184,21 +184,21 @@ Public Class BattSiemEngine
                         khmerArray.Add(New VariousSign(VariousSignSet.CAMNU_PII_KUUK))
                         i += 1
                     Else
-                        nextUniChar = catchSpecialCases(khmerUni, str, i)
-                        khmerScript = getKhmerScript(nextUniChar)
+                        checkedUniChar = catchSpecialCases(khmerUni, str, i)
+                        khmerScript = getKhmerScript(checkedUniChar)
                         khmerArray.Add(khmerScript)
                     End If
                 ElseIf i = 0 Then
                     khmerArray.Add(New VariousSign(VariousSignSet.CAMNU_PII_KUUK))
                     i += 1
                 Else
-                    nextUniChar = catchSpecialCases(khmerUni, str, i)
-                    khmerScript = getKhmerScript(nextUniChar)
+                    checkedUniChar = catchSpecialCases(khmerUni, str, i)
+                    khmerScript = getKhmerScript(checkedUniChar)
                     khmerArray.Add(khmerScript)
                 End If
             Else
-                nextUniChar = catchSpecialCases(khmerUni, str, i)
-                khmerScript = getKhmerScript(nextUniChar)
+                checkedUniChar = catchSpecialCases(khmerUni, str, i)
+                khmerScript = getKhmerScript(checkedUniChar)
                 khmerArray.Add(khmerScript)
             End If
         Catch ex As Exception

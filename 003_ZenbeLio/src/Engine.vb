@@ -17,8 +17,8 @@ Public Class Engine
             If checkHeader(fileName) Then
                 file = IO.File.OpenText(fileName)
                 Dim Line As String = ""
-                Dim unicode As Integer = 0
-                Dim uniQuantity As Integer = 0
+                Dim fontCode As Integer = 0
+                Dim unicodeValue As Integer = 0
                 Dim eType As Byte = 0
                 Dim uniTypePair As UnicodeWithType
                 While Not Line Is Nothing
@@ -31,12 +31,12 @@ Public Class Engine
                         ' The comment test runs before Trim, so "#" must be in the first column. A
                         ' trimmed data line shorter than 11 characters makes Substring throw.
                         Line = Trim(Line)
-                        unicode = CInt("&H" & Line.Substring(0, 4))
-                        uniQuantity = CInt("&H" & Line.Substring(5, 4))
+                        fontCode = CInt("&H" & Line.Substring(0, 4))
+                        unicodeValue = CInt("&H" & Line.Substring(5, 4))
                         eType = CByte("&H" & Line.Substring(10, 1))
-                        uniTypePair = New UnicodeWithType(uniQuantity, eType)
+                        uniTypePair = New UnicodeWithType(unicodeValue, eType)
                         ' A font code listed twice makes Add throw, so the whole load fails.
-                        dico.Add(unicode, uniTypePair)
+                        dico.Add(fontCode, uniTypePair)
                     End If
                 End While
 

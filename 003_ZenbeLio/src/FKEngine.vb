@@ -17,7 +17,7 @@ Public Class FKEngine
     Public Function toCSS(ByVal str As String) As Collection
         Dim kArray As New Collection
         Dim kCodePair As UnicodeWithType
-        Dim kCodePair2 As UnicodeWithType
+        Dim checkedCodePair As UnicodeWithType
         Dim kScript As KhmerScript
         Dim i As Long = 0
 
@@ -36,8 +36,8 @@ Public Class FKEngine
                     If kCodePair.type = KhmerScriptSet.INDEPENDENT_SCRIPT Then
                         catchIndependentScriptCase(kCodePair, kArray, str, i)
                     Else
-                        kCodePair2 = catchSpecialCases(kCodePair, str, i)
-                        kScript = getKhmerScript(kCodePair2)
+                        checkedCodePair = catchSpecialCases(kCodePair, str, i)
+                        kScript = getKhmerScript(checkedCodePair)
                         kArray.Add(kScript)
                     End If
                 End If
@@ -110,7 +110,7 @@ Public Class FKEngine
     End Sub
 
     Private Sub catchIndependentScriptCase(ByVal khmerUni As UnicodeWithType, ByRef khmerArray As Collection, ByVal str As String, ByRef i As Long)
-        Dim kCodePair2 As UnicodeWithType
+        Dim checkedCodePair As UnicodeWithType
         Dim kScript As KhmerScript
         Dim uni As UnicodeWithType
 
@@ -125,18 +125,18 @@ Public Class FKEngine
                     If uni.code = 32 OrElse str.Chars(i - 1) = " "c OrElse str.Chars(i - 1) = ControlChars.Tab Then
                         khmerArray.Add(New VariousSign(VariousSignSet.CAMNU_PII_KUUK))
                     Else
-                        kCodePair2 = catchSpecialCases(khmerUni, str, i)
-                        kScript = getKhmerScript(kCodePair2)
+                        checkedCodePair = catchSpecialCases(khmerUni, str, i)
+                        kScript = getKhmerScript(checkedCodePair)
                         khmerArray.Add(kScript)
                     End If
                 Else
-                    kCodePair2 = catchSpecialCases(khmerUni, str, i)
-                    kScript = getKhmerScript(kCodePair2)
+                    checkedCodePair = catchSpecialCases(khmerUni, str, i)
+                    kScript = getKhmerScript(checkedCodePair)
                     khmerArray.Add(kScript)
                 End If
             Else
-                kCodePair2 = catchSpecialCases(khmerUni, str, i)
-                kScript = getKhmerScript(kCodePair2)
+                checkedCodePair = catchSpecialCases(khmerUni, str, i)
+                kScript = getKhmerScript(checkedCodePair)
                 khmerArray.Add(kScript)
             End If
 
@@ -291,7 +291,7 @@ Public Class FKEngine
                         i = i - 1
                         Return khmerUni
                     End If
-                ElseIf code = 12295 Then
+                ElseIf code = SpecialScriptSet.ILLEGAL_LYY Then
                     Return New UnicodeWithType(IndependentVowelSet.LYY, KhmerScriptSet.INDEPENDENT_SCRIPT)
                 ElseIf code = ConsonantSet.THO Then
                     If khPair.type = KhmerScriptSet.SOUTH_SUBSCRIPT Then

@@ -42,7 +42,7 @@ Public Class FontDictionary
         End If
         ' Codes below &H20 are rejected. This matches Engine.getUnicode, which returns such codes
         ' unchanged without a lookup.
-        Select Case CInt(key)
+        Select Case key
             Case Is < &H20
                 Throw New ArgumentException( _
                 "Key must be more than 0020(HEX).", "Lowest Boundery: key")
@@ -61,7 +61,7 @@ Public Class FontDictionary
             Throw New ArgumentException( _
                 "Key must be of type integer.", "key")
         End If
-        Select Case CInt(key)
+        Select Case key
             Case Is < &H20
                 Throw New ArgumentException( _
                     "Key must be more than 0020(HEX).", _
@@ -79,7 +79,7 @@ Public Class FontDictionary
             Throw New ArgumentException( _
                 "Key must be of type integer.", "key")
         End If
-        Select Case CInt(key)
+        Select Case key
             Case Is < &H20
                 Throw New ArgumentException( _
                     "Key must be more than 0020(HEX).", _
@@ -100,7 +100,7 @@ Public Class FontDictionary
             Throw New ArgumentException( _
                 "key must be of type integer.", "key")
         End If
-        Select Case CInt(key)
+        Select Case key
             Case Is > &H20
                 Throw New ArgumentException( _
                     "Key must be no more than 0020(HEX).", "key")

@@ -3,17 +3,17 @@
 ''' </summary>
 Public Class FormatString
     'The sentence variable contains the sentence to be formated
-    Private stence As String
-    Private fN As String
+    Private _sentence As String
+    Private _fontName As String
 
     'The constructor method
     Public Sub New(ByVal sentence_ As String, ByVal fontName_ As String)
-        stence = sentence_
-        fN = fontName_
+        _sentence = sentence_
+        _fontName = fontName_
     End Sub
     Public Sub New()
-        stence = ""
-        fN = ""
+        _sentence = ""
+        _fontName = ""
     End Sub
 
     ''' <summary>
@@ -22,24 +22,24 @@ Public Class FormatString
     ''' </summary>
     Public Function getCharacter(ByVal index As Integer) As Char
         Dim tempCharArray() As Char
-        tempCharArray = stence.ToCharArray
+        tempCharArray = _sentence.ToCharArray
         Return tempCharArray(index)
     End Function
 
     Public Property sentence() As String
         Get
-            Return stence
+            Return _sentence
         End Get
         Set(ByVal Value As String)
-            stence = Value
+            _sentence = Value
         End Set
     End Property
     Public Property fontName() As String
         Get
-            Return fN
+            Return _fontName
         End Get
         Set(ByVal Value As String)
-            fN = Value
+            _fontName = Value
         End Set
     End Property
 End Class

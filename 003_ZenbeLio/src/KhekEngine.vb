@@ -23,16 +23,16 @@ Public Class KhekEngine
             Dim khmerScript As KhmerScript
 
             While i < str.Length
-                Dim utuype As UnicodeWithType = eng.getUnicode(str(CInt(i)))
+                Dim khmerUni As UnicodeWithType = eng.getUnicode(str(CInt(i)))
                 ' Codes above LOW_BOUND are ligatures with no single Khek code and are split by
                 ' writeSpecialScript. ILLEGAL_NYO is above that bound too, but it is kept out so
                 ' that catchSpecialCases can pair it with a following subscript NYO.
-                If utuype.code > SpecialScriptSet.LOW_BOUND And utuype.code <> SpecialScriptSet.ILLEGAL_NYO Then
-                    Me.writeSpecialScript(utuype, str, i, khmerCodeArray)
-                ElseIf utuype.type = KhmerScriptSet.INDEPENDENT_SCRIPT Then
-                    Me.catchIndependentScriptCase(utuype, khmerCodeArray, str, i)
+                If khmerUni.code > SpecialScriptSet.LOW_BOUND And khmerUni.code <> SpecialScriptSet.ILLEGAL_NYO Then
+                    Me.writeSpecialScript(khmerUni, str, i, khmerCodeArray)
+                ElseIf khmerUni.type = KhmerScriptSet.INDEPENDENT_SCRIPT Then
+                    Me.catchIndependentScriptCase(khmerUni, khmerCodeArray, str, i)
                 Else
-                    Dim uni_withtype As UnicodeWithType = catchSpecialCases(utuype, str, i)
+                    Dim uni_withtype As UnicodeWithType = catchSpecialCases(khmerUni, str, i)
                     khmerScript = getKhmerScript(uni_withtype)
                     khmerCodeArray.Add(khmerScript)
                 End If
@@ -228,9 +228,8 @@ Public Class KhekEngine
                 If uni.code = ConsonantShifterSet.TRIISAP Then
                     Return New UnicodeWithType(IndependentVowelSet.QUK, KhmerScriptSet.INDEPENDENT_SCRIPT)
                 Else
-                    Dim con_triisap As UnicodeWithType = khmerUni
                     i -= 1
-                    Return con_triisap
+                    Return khmerUni
                 End If
             Else
                 Return khmerUni
@@ -255,15 +254,13 @@ Public Class KhekEngine
                         If uni.type = KhmerScriptSet.SOUTH_SUBSCRIPT Then
                             Return New UnicodeWithType(IndependentVowelSet.RY, KhmerScriptSet.INDEPENDENT_SCRIPT)
                         Else
-                            Dim con_triisap As UnicodeWithType = khmerUni
                             i -= 1
-                            Return con_triisap
+                            Return khmerUni
                         End If
 
                     Case Else
-                        Dim con_triisap As UnicodeWithType = khmerUni
                         i -= 1
-                        Return con_triisap
+                        Return khmerUni
 
                 End Select
             Else
@@ -290,18 +287,16 @@ Public Class KhekEngine
                         If uni.type = KhmerScriptSet.SOUTH_SUBSCRIPT Then
                             Return New UnicodeWithType(IndependentVowelSet.LY, KhmerScriptSet.INDEPENDENT_SCRIPT)
                         Else
-                            Dim con_triisap As UnicodeWithType = khmerUni
                             i -= 1
-                            Return con_triisap
+                            Return khmerUni
                         End If
 
                     Case ConsonantSet.THO
                         If uni.type = KhmerScriptSet.SOUTH_SUBSCRIPT Then
                             Return New UnicodeWithType(IndependentVowelSet.QAI, KhmerScriptSet.INDEPENDENT_SCRIPT)
                         Else
-                            Dim con_triisap As UnicodeWithType = khmerUni
                             i -= 1
-                            Return con_triisap
+                            Return khmerUni
                         End If
 
                     Case DependentVowelSignSet.SRAK_AA
@@ -314,8 +309,8 @@ Public Class KhekEngine
                                 Case VariousSignSet.NIKAHIT
                                     If i < str.Length - 1 Then
                                         i += 1
-                                        Dim uni3 As UnicodeWithType = eng.getUnicode(str(CInt(i)))
-                                        If uni3.type = KhmerScriptSet.EAST_SUBSCRIPT OrElse uni3.type = KhmerScriptSet.SOUTH_SUBSCRIPT OrElse uni3.type = KhmerScriptSet.EAST_VOWEL OrElse uni3.type = KhmerScriptSet.SOUTH_VOWEL OrElse uni3.type = KhmerScriptSet.NORTH_VOWEL Then
+                                        Dim following_uni As UnicodeWithType = eng.getUnicode(str(CInt(i)))
+                                        If following_uni.type = KhmerScriptSet.EAST_SUBSCRIPT OrElse following_uni.type = KhmerScriptSet.SOUTH_SUBSCRIPT OrElse following_uni.type = KhmerScriptSet.EAST_VOWEL OrElse following_uni.type = KhmerScriptSet.SOUTH_VOWEL OrElse following_uni.type = KhmerScriptSet.NORTH_VOWEL Then
                                             ' i has moved three places. Stepping back two leaves
                                             ' it on SRAK_AA, so PO and SRAK_AA are consumed as NYO
                                             ' and NIKAHIT is read next. Stepping back three
@@ -323,16 +318,14 @@ Public Class KhekEngine
                                             i -= 2
                                             Return New UnicodeWithType(ConsonantSet.NYO, KhmerScriptSet.CONSONANT_MUUSIKATOAN)
                                         Else
-                                            Dim con_triisap As UnicodeWithType = khmerUni
                                             i -= 3
-                                            Return con_triisap
+                                            Return khmerUni
                                         End If
                                     Else
-                                        Dim con_triisap As UnicodeWithType = khmerUni
                                         ' Nothing follows NIKAHIT, so i goes back two places to
                                         ' PO.
                                         i -= 2
-                                        Return con_triisap
+                                        Return khmerUni
                                     End If
                                 Case Else
                                     If vs_uni.type = KhmerScriptSet.EAST_SUBSCRIPT OrElse vs_uni.type = KhmerScriptSet.SOUTH_SUBSCRIPT OrElse vs_uni.type = KhmerScriptSet.EAST_VOWEL OrElse vs_uni.type = KhmerScriptSet.SOUTH_VOWEL OrElse vs_uni.type = KhmerScriptSet.NORTH_VOWEL Then
@@ -348,26 +341,23 @@ Public Class KhekEngine
                                         End If
                                         Return New UnicodeWithType(ConsonantSet.NYO, KhmerScriptSet.CONSONANT_MUUSIKATOAN)
                                     Else
-                                        Dim con_triisap As UnicodeWithType = khmerUni
                                         ' The sign after SRAK_AA is not of a qualifying type, so i
                                         ' returns to PO.
                                         i -= 2
-                                        Return con_triisap
+                                        Return khmerUni
                                     End If
 
                             End Select
 
                         Else
-                            Dim con_triisap As UnicodeWithType = khmerUni
                             ' SRAK_AA is the last character, so PO stands alone.
                             i -= 1
-                            Return con_triisap
+                            Return khmerUni
                         End If
 
                     Case Else
-                        Dim con_triisap As UnicodeWithType = khmerUni
                         i -= 1
-                        Return con_triisap
+                        Return khmerUni
 
                 End Select
             Else

@@ -30,7 +30,7 @@ Public Class LimonEngine
 
         Dim i As Int64
 
-        Dim currentUnicode As UnicodeWithType, nextUnicode As UnicodeWithType
+        Dim currentUnicode As UnicodeWithType, resultUnicode As UnicodeWithType
 
         Dim khmerScriptCollection As New Collection
         Dim script As KhmerScript
@@ -55,8 +55,8 @@ Public Class LimonEngine
                     Me.catchIndependentScriptCase(currentUnicode, khmerScriptCollection, str, i)
 
                 Else
-                    nextUnicode = Me.catchSpecialCases(currentUnicode, str, i)
-                    script = getKhmerScript(nextUnicode)
+                    resultUnicode = Me.catchSpecialCases(currentUnicode, str, i)
+                    script = getKhmerScript(resultUnicode)
                     khmerScriptCollection.Add(script)
 
                 End If
@@ -82,7 +82,7 @@ Public Class LimonEngine
                                     ByVal str As String, _
                                     ByRef i As Int64)
 
-        Dim npStackUnicode As UnicodeWithType, previousUnicode As UnicodeWithType
+        Dim resultUnicode As UnicodeWithType, previousUnicode As UnicodeWithType
 
         Dim script As KhmerScript
 
@@ -101,9 +101,9 @@ Public Class LimonEngine
                             New VariousSign(VariousSignSet.CAMNU_PII_KUUK))
 
                     Else
-                        npStackUnicode = _
+                        resultUnicode = _
                             Me.catchSpecialCases(khmerUni, str, i)
-                        script = getKhmerScript(npStackUnicode)
+                        script = getKhmerScript(resultUnicode)
                         khmerArray.Add(script)
 
                     End If
@@ -112,16 +112,16 @@ Public Class LimonEngine
                         khmerArray.Add( _
                             New VariousSign(VariousSignSet.CAMNU_PII_KUUK))
                     Else
-                        npStackUnicode = Me.catchSpecialCases(khmerUni, str, i)
-                        script = getKhmerScript(npStackUnicode)
+                        resultUnicode = Me.catchSpecialCases(khmerUni, str, i)
+                        script = getKhmerScript(resultUnicode)
                         khmerArray.Add(script)
                     End If
 
                 End If
 
             Else
-                npStackUnicode = Me.catchSpecialCases(khmerUni, str, i)
-                script = getKhmerScript(npStackUnicode)
+                resultUnicode = Me.catchSpecialCases(khmerUni, str, i)
+                script = getKhmerScript(resultUnicode)
                 khmerArray.Add(script)
             End If
 
@@ -169,28 +169,28 @@ Public Class LimonEngine
                                         ByVal str As String, _
                                         ByRef i As Int64) As UnicodeWithType
 
-        Dim npStackUnicode As UnicodeWithType
+        Dim resultUnicode As UnicodeWithType
 
         Try
 
             Select Case khmerUni.code
 
                 Case IndependentVowelSet.QU
-                    npStackUnicode = Me.catchQU6055(khmerUni, str, i)
+                    resultUnicode = Me.catchQU6055(khmerUni, str, i)
 
                 Case ConsonantSet.BA
-                    npStackUnicode = Me.catchBA6036(khmerUni, str, i)
+                    resultUnicode = Me.catchBA6036(khmerUni, str, i)
 
                 Case ConsonantSet.PO
-                    npStackUnicode = Me.catchPO6038(khmerUni, str, i)
+                    resultUnicode = Me.catchPO6038(khmerUni, str, i)
 
 
                 Case Else
-                    npStackUnicode = khmerUni
+                    resultUnicode = khmerUni
 
             End Select
 
-            Return npStackUnicode
+            Return resultUnicode
 
         Catch ex As Exception
             Throw New Exception(ex.Message)
@@ -206,7 +206,7 @@ Public Class LimonEngine
                                     ByVal str As String, _
                                     ByRef i As Int64) As UnicodeWithType
 
-        Dim currentUnicode As UnicodeWithType, npStackUnicode As UnicodeWithType
+        Dim currentUnicode As UnicodeWithType, resultUnicode As UnicodeWithType
 
         Try
             ' On the last character there is nothing to look ahead at, so the code is returned
@@ -215,19 +215,19 @@ Public Class LimonEngine
                 i += 1
                 currentUnicode = Me.eng.getUnicode(str(i))
                 If currentUnicode.code = ConsonantShifterSet.TRIISAP Then
-                    npStackUnicode = _
+                    resultUnicode = _
                         New UnicodeWithType(IndependentVowelSet.QUK, _
                                             KhmerScriptSet.INDEPENDENT_SCRIPT)
                 Else
-                    npStackUnicode = khmerUni
+                    resultUnicode = khmerUni
                     ' Undo the lookahead so toCSS reads the next character again.
                     i -= 1
                 End If
             Else
-                npStackUnicode = khmerUni
+                resultUnicode = khmerUni
             End If
 
-            Return npStackUnicode
+            Return resultUnicode
 
         Catch ex As Exception
             Throw New Exception(ex.Message)
@@ -243,42 +243,41 @@ Public Class LimonEngine
                                     ByVal str As String, _
                                     ByRef i As Int64) As UnicodeWithType
 
-        Dim currentUnicode As UnicodeWithType, npStackUnicode As UnicodeWithType
-        Dim tempCStateType As Integer
+        Dim currentUnicode As UnicodeWithType, resultUnicode As UnicodeWithType
+        Dim code As Integer
 
         Try
             If i < str.Length - 1 Then
                 i += 1
                 currentUnicode = Me.eng.getUnicode(str(i))
-                tempCStateType = currentUnicode.code
+                code = currentUnicode.code
 
                 If currentUnicode.code = ConsonantSet.NYO Then
                     ' Only a NYO tagged as south subscript merges; other NYO forms are
                     ' restored.
                     If currentUnicode.type = KhmerScriptSet.SOUTH_SUBSCRIPT Then
-                        npStackUnicode = _
+                        resultUnicode = _
                             New UnicodeWithType(IndependentVowelSet.RY, _
                                                 KhmerScriptSet.INDEPENDENT_SCRIPT)
 
                     Else
-                        npStackUnicode = khmerUni
+                        resultUnicode = khmerUni
                         i -= 1
 
                     End If
-                ElseIf tempCStateType = 12295 Then
-                    ' 12295 equals SpecialScriptSet.ILLEGAL_LYY, compared here as a literal.
-                    npStackUnicode = _
+                ElseIf code = SpecialScriptSet.ILLEGAL_LYY Then
+                    resultUnicode = _
                         New UnicodeWithType(IndependentVowelSet.RYY, _
                                             KhmerScriptSet.INDEPENDENT_SCRIPT)
                 Else
-                    npStackUnicode = khmerUni
+                    resultUnicode = khmerUni
                     i -= 1
                 End If
             Else
-                npStackUnicode = khmerUni
+                resultUnicode = khmerUni
             End If
 
-            Return npStackUnicode
+            Return resultUnicode
 
         Catch ex As Exception
             Throw New Exception(ex.Message)
@@ -295,55 +294,55 @@ Public Class LimonEngine
                                     ByVal str As String, _
                                     ByRef i As Int64) As UnicodeWithType
 
-        Dim currentUnicode As UnicodeWithType, npStackUnicode As UnicodeWithType, arrowWithType As UnicodeWithType, followingUnicode As UnicodeWithType
-        Dim tempCStateType As Integer
+        Dim currentUnicode As UnicodeWithType, resultUnicode As UnicodeWithType, nextUnicode As UnicodeWithType, followingUnicode As UnicodeWithType
+        Dim code As Integer
 
         Try
             If i < str.Length - 1 Then
                 i += 1
                 currentUnicode = Me.eng.getUnicode(str(i))
-                tempCStateType = currentUnicode.code
+                code = currentUnicode.code
 
                 If currentUnicode.code = ConsonantSet.NYO Then
                     If currentUnicode.type = KhmerScriptSet.SOUTH_SUBSCRIPT Then
-                        npStackUnicode = _
+                        resultUnicode = _
                             New UnicodeWithType(IndependentVowelSet.LY, _
                                             KhmerScriptSet.INDEPENDENT_SCRIPT)
 
                     Else
-                        npStackUnicode = khmerUni
+                        resultUnicode = khmerUni
                         i -= 1
 
                     End If
-                ElseIf tempCStateType = 12295 Then
-                    npStackUnicode = _
+                ElseIf code = SpecialScriptSet.ILLEGAL_LYY Then
+                    resultUnicode = _
                         New UnicodeWithType(IndependentVowelSet.LYY, _
                                             KhmerScriptSet.INDEPENDENT_SCRIPT)
-                ElseIf tempCStateType = ConsonantSet.THO Then
+                ElseIf code = ConsonantSet.THO Then
                     If currentUnicode.type = KhmerScriptSet.SOUTH_SUBSCRIPT Then
-                        npStackUnicode = _
+                        resultUnicode = _
                             New UnicodeWithType(IndependentVowelSet.QAI, _
                                                     KhmerScriptSet.INDEPENDENT_SCRIPT)
 
                     Else
-                        npStackUnicode = khmerUni
+                        resultUnicode = khmerUni
                         i -= 1
 
                     End If
 
-                ElseIf tempCStateType = DependentVowelSignSet.SRAK_AA Then
+                ElseIf code = DependentVowelSignSet.SRAK_AA Then
 
 
                     ' PO SRAK_AA needs a third character to decide; at the end of the text i
                     ' steps back one, to PO.
                     If i < str.Length - 1 Then
                         i += 1
-                        arrowWithType = Me.eng.getUnicode(str(i))
-                        tempCStateType = arrowWithType.code
+                        nextUnicode = Me.eng.getUnicode(str(i))
+                        code = nextUnicode.code
 
                         ' NIKAHIT after PO SRAK_AA: a further character must exist before the
                         ' match is decided.
-                        If tempCStateType = VariousSignSet.NIKAHIT Then
+                        If code = VariousSignSet.NIKAHIT Then
 
                             If i < str.Length - 1 Then
                                 i += 1
@@ -356,13 +355,13 @@ Public Class LimonEngine
                                     followingUnicode.type = KhmerScriptSet.NORTH_VOWEL Then
                                     ' The character after the NIKAHIT decides. On a match i steps
                                     ' back two, to SRAK_AA, so toCSS reads NIKAHIT again.
-                                    npStackUnicode = _
+                                    resultUnicode = _
                                         New UnicodeWithType(ConsonantSet.NYO, _
                                                                 KhmerScriptSet.CONSONANT_MUUSIKATOAN)
                                     i -= 2
 
                                 Else
-                                    npStackUnicode = khmerUni
+                                    resultUnicode = khmerUni
                                     ' Three steps undo SRAK_AA, NIKAHIT and the following
                                     ' character, landing on PO.
                                     i -= 3
@@ -370,7 +369,7 @@ Public Class LimonEngine
                                 End If
 
                             Else
-                                npStackUnicode = khmerUni
+                                resultUnicode = khmerUni
                                 ' NIKAHIT was the last character; two steps land on PO.
                                 i -= 2
 
@@ -381,14 +380,14 @@ Public Class LimonEngine
                             ' After PO SRAK_AA, a character of subscript or vowel type gives
                             ' NYO muusikatoan. Example: PO at 5, SRAK_AA at 6, a south vowel
                             ' at 7: i ends at 6 and toCSS reads the vowel next.
-                            If arrowWithType.type = KhmerScriptSet.EAST_SUBSCRIPT OrElse _
-                                arrowWithType.type = KhmerScriptSet.SOUTH_SUBSCRIPT OrElse _
-                                arrowWithType.type = KhmerScriptSet.EAST_VOWEL OrElse _
-                                arrowWithType.type = KhmerScriptSet.SOUTH_VOWEL OrElse _
-                                arrowWithType.type = KhmerScriptSet.NORTH_VOWEL Then
+                            If nextUnicode.type = KhmerScriptSet.EAST_SUBSCRIPT OrElse _
+                                nextUnicode.type = KhmerScriptSet.SOUTH_SUBSCRIPT OrElse _
+                                nextUnicode.type = KhmerScriptSet.EAST_VOWEL OrElse _
+                                nextUnicode.type = KhmerScriptSet.SOUTH_VOWEL OrElse _
+                                nextUnicode.type = KhmerScriptSet.NORTH_VOWEL Then
                                 ' A NYO-coded character is consumed too, unless its raw
                                 ' character is ChrW(216), in which case it is read again.
-                                If arrowWithType.code = ConsonantSet.NYO Then                           ' Exception for PO6038.
+                                If nextUnicode.code = ConsonantSet.NYO Then                           ' Exception for PO6038.
                                     If str(i) = ChrW(216) Then
                                         i -= 1
 
@@ -399,12 +398,12 @@ Public Class LimonEngine
 
                                 End If
 
-                                npStackUnicode = _
+                                resultUnicode = _
                                     New UnicodeWithType(ConsonantSet.NYO, _
                                                      KhmerScriptSet.CONSONANT_MUUSIKATOAN)
 
                             Else
-                                npStackUnicode = khmerUni
+                                resultUnicode = khmerUni
                                 ' Two steps undo SRAK_AA and this character, landing on PO.
                                 i -= 2
 
@@ -412,21 +411,21 @@ Public Class LimonEngine
                         End If
 
                     Else
-                        npStackUnicode = khmerUni
+                        resultUnicode = khmerUni
                         ' SRAK_AA was the last character; step back to PO.
                         i -= 1
                     End If
 
                 Else
-                    npStackUnicode = khmerUni
+                    resultUnicode = khmerUni
                     i -= 1
                 End If
 
             Else
-                npStackUnicode = khmerUni
+                resultUnicode = khmerUni
             End If
 
-            Return npStackUnicode
+            Return resultUnicode
 
         Catch ex As Exception
             Throw New Exception(ex.Message)

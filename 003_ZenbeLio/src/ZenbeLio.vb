@@ -595,8 +595,7 @@ Public Class ConversionController
                     ' An unknown prefix returns the input object itself, unconverted.
                     Return inputString
             End Select
-            Dim outputString As FormatString = Me.reformKhmerSentence(talritecString)
-            Return outputString
+            Return Me.reformKhmerSentence(talritecString)
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
