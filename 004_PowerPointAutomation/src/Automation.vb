@@ -21,10 +21,10 @@ Public Class Automation
             OFD.ShowDialog()
 
             If OFD.FileName.Trim <> "" Then
-                Me.txtBrowse.Text = OFD.FileName.ToString
+                Me.txtBrowse.Text = OFD.FileName
                 ' Inserts before the last dot, so "deck.ppt" becomes "deck(Unicode).ppt". A name
                 ' without a dot makes LastIndexOf return -1, and Insert then throws.
-                Me.txtSaveAs.Text = Me.txtBrowse.Text.ToString.Insert(Me.txtBrowse.Text.ToString.LastIndexOf("."), "(Unicode)")
+                Me.txtSaveAs.Text = Me.txtBrowse.Text.Insert(Me.txtBrowse.Text.LastIndexOf("."), "(Unicode)")
                 Me.btnConvert.Select()
                 ' These flags let Convert go ahead after browsing even when no presentation was
                 ' found at load.
@@ -46,7 +46,7 @@ Public Class Automation
         Try
             SFD.ShowDialog()
             If SFD.FileName.Trim <> "" Then
-                Me.txtSaveAs.Text = SFD.FileName.ToString
+                Me.txtSaveAs.Text = SFD.FileName
                 Me.btnConvert.Select()
             End If
         Catch ex As Exception
@@ -86,16 +86,16 @@ Public Class Automation
 
         If hasActiveApplication = True Then
             Try
-                ' Saved is a tri-state, where 0 means unsaved changes. The paths are cleared so
+                ' Saved is a tri-state, where msoFalse means unsaved changes. The paths are cleared so
                 ' the user must browse to a saved file instead.
-                If myPresent.Saved = 0 Then
+                If myPresent.Saved = Microsoft.Office.Core.MsoTriState.msoFalse Then
                     MsgBox("The active presentation [" & myPresent.FullName & "]" & vbNewLine & "Is not saved." & vbNewLine & "Please save your presentation before converting.", vbInformation, "Northwind Language Lab")
                     Me.txtBrowse.Text = ""
                     Me.txtSaveAs.Text = ""
                     Me.btnBrowse.Select()
                 Else
                     Me.txtBrowse.Text = myApp.ActivePresentation.FullName
-                    Me.txtSaveAs.Text = Me.txtBrowse.Text.ToString.Insert(Me.txtBrowse.Text.ToString.LastIndexOf("."), "(Unicode)")
+                    Me.txtSaveAs.Text = Me.txtBrowse.Text.Insert(Me.txtBrowse.Text.LastIndexOf("."), "(Unicode)")
 
                     myPresent = myApp.ActivePresentation
                     hasActivePresentation = True
@@ -156,12 +156,12 @@ Public Class Automation
 
                             ' A file already open in PowerPoint is reused through its index, and
                             ' any other file is opened in the branch below.
-                            If ExistsPresentation(Me.txtBrowse.Text.ToString) = True Then
+                            If ExistsPresentation(Me.txtBrowse.Text) = True Then
 
                                 Try
-                                    myPresent = myApp.Presentations(GetIndexOf(Me.txtBrowse.Text.ToString))
-                                    If IO.File.Exists(Me.txtSaveAs.Text.ToString) Then
-                                        If MsgBox("The file [" & Me.txtSaveAs.Text.ToString & "] already exists," & vbNewLine & _
+                                    myPresent = myApp.Presentations(GetIndexOf(Me.txtBrowse.Text))
+                                    If IO.File.Exists(Me.txtSaveAs.Text) Then
+                                        If MsgBox("The file [" & Me.txtSaveAs.Text & "] already exists," & vbNewLine & _
                                         "Do you want to over wirte this file?", MsgBoxStyle.YesNo, "Northwind Language Lab") = MsgBoxResult.No Then
                                             Me.btnConvert.Text = "To &Unicode"
                                             Me.btnBrowse.Enabled = True
@@ -174,13 +174,13 @@ Public Class Automation
                                     ' Any presentation already open at the target path is closed
                                     ' first, so SaveAs is not writing over a file PowerPoint has
                                     ' open.
-                                    If ExistsPresentation(Me.txtSaveAs.Text.ToString) Then
-                                        myApp.Presentations(GetIndexOf(Me.txtSaveAs.Text.ToString)).Close()
+                                    If ExistsPresentation(Me.txtSaveAs.Text) Then
+                                        myApp.Presentations(GetIndexOf(Me.txtSaveAs.Text)).Close()
                                     End If
                                     ' SaveAs runs before Convert so the edits go into the copy.
                                     ' After it, myPresent refers to the new path, and the later
                                     ' Save writes there rather than to the source.
-                                    myPresent.SaveAs(Me.txtSaveAs.Text.ToString, PowerPoint.PpSaveAsFileType.ppSaveAsPresentation, Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
+                                    myPresent.SaveAs(Me.txtSaveAs.Text, PowerPoint.PpSaveAsFileType.ppSaveAsPresentation, Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
                                     ' The bar runs from 0 to 1000, and 10 marks that the copy has
                                     ' been written.
                                     Me.PBar.Value = 10
@@ -198,9 +198,9 @@ Public Class Automation
                                     ' The arguments are ReadOnly false, Untitled false and
                                     ' WithWindow true. This is why the application is made visible
                                     ' just before.
-                                    myPresent = myApp.Presentations.Open(Me.txtBrowse.Text.ToString, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue)
-                                    If IO.File.Exists(Me.txtSaveAs.Text.ToString) Then
-                                        If MsgBox("The file [" & Me.txtSaveAs.Text.ToString & "] already exists," & vbNewLine & _
+                                    myPresent = myApp.Presentations.Open(Me.txtBrowse.Text, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue)
+                                    If IO.File.Exists(Me.txtSaveAs.Text) Then
+                                        If MsgBox("The file [" & Me.txtSaveAs.Text & "] already exists," & vbNewLine & _
                                         "Do you want to over wirte this file?", MsgBoxStyle.YesNo, "Northwind Language Lab") = MsgBoxResult.No Then
                                             Application.DoEvents()
                                             Me.btnConvert.Text = "To &Unicode"
@@ -211,10 +211,10 @@ Public Class Automation
                                             Exit Sub
                                         End If
                                     End If
-                                    If ExistsPresentation(Me.txtSaveAs.Text.ToString) Then
-                                        myApp.Presentations(GetIndexOf(Me.txtSaveAs.Text.ToString)).Close()
+                                    If ExistsPresentation(Me.txtSaveAs.Text) Then
+                                        myApp.Presentations(GetIndexOf(Me.txtSaveAs.Text)).Close()
                                     End If
-                                    myPresent.SaveAs(Me.txtSaveAs.Text.ToString, PowerPoint.PpSaveAsFileType.ppSaveAsPresentation, Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
+                                    myPresent.SaveAs(Me.txtSaveAs.Text, PowerPoint.PpSaveAsFileType.ppSaveAsPresentation, Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
                                     Me.PBar.Value = 10
                                     Convert(Me)
 
@@ -231,7 +231,7 @@ Public Class Automation
                 Me.Close()
             Case "&Stop Process"
                 Try
-                    Dim fn1 As String = Me.txtSaveAs.Text.ToString
+                    Dim saveAsPath As String = Me.txtSaveAs.Text
                     ' Save writes to whatever path myPresent holds now, which is the copy only
                     ' once SaveAs has run.
                     myPresent.Save()
@@ -249,7 +249,7 @@ Public Class Automation
     Private Sub Automation_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         ' This block runs only when the caption equals this exact text and the bar is below its
         ' maximum of 1000.
-        If Me.PBar.Value < 1000 And Me.btnConvert.Text.ToString = "&Stop Process" Then
+        If Me.PBar.Value < 1000 And Me.btnConvert.Text = "&Stop Process" Then
             Try
                 myPresent.Save()
                 myPresent.Close()

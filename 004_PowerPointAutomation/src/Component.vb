@@ -3,7 +3,7 @@ Imports PowerPoint
 
 Module Component
     Public Browse_Status As Boolean
-    Public temp As String
+    Public sizedFontName As String
 
 	Public ConvertToUnicode As ConversionController
     Public strFSUnicode As FormatString
@@ -24,7 +24,7 @@ Module Component
     'check for the same name'
     Public Function GetIndexOf(ByVal pPreName As String) As Integer
         For i As Integer = 1 To myApp.Presentations.Count
-            If myApp.Presentations.Item(i).FullName.ToString = pPreName Then
+            If myApp.Presentations.Item(i).FullName = pPreName Then
                 Return i
             End If
         Next
@@ -36,7 +36,7 @@ Module Component
     ''' </summary>
     Public Function ExistsPresentation(ByVal pPreName As String) As Boolean
         For i As Integer = 1 To myApp.Presentations.Count
-            If myApp.Presentations.Item(i).FullName.ToString = pPreName Then
+            If myApp.Presentations.Item(i).FullName = pPreName Then
                 Return True
             End If
         Next
@@ -46,13 +46,13 @@ Module Component
     Public Sub Convert(ByRef pForm As Automation) ' / Converting Sub'
         If terminator Then Return
         Dim sh As PowerPoint.Shape
-        Dim step1 As Double = 0
+        Dim progressStep As Double = 0
         Dim b As Double
 
-        step1 = step1 + myPresent.Slides.Count
+        progressStep = progressStep + myPresent.Slides.Count
         ' Each slide adds an equal share of 1000 to the bar. Example: 8 slides give 125 per slide.
         ' With no slides the loop is skipped and the bar goes straight to 1000.
-        step1 = 1000 / step1
+        progressStep = 1000 / progressStep
 
         Try
 
@@ -80,10 +80,9 @@ Module Component
                     sh = myPresent.SlideMaster.Shapes.Item(n)
 
                     If sh.Type <> 7 Then
-                        ' -1 is msoTrue in Office tri-state properties.
-                        If sh.HasTextFrame = -1 Then
+                        If sh.HasTextFrame = Microsoft.Office.Core.MsoTriState.msoTrue Then
                             ConvertInShape(sh)
-                        ElseIf sh.HasTable = -1 Then
+                        ElseIf sh.HasTable = Microsoft.Office.Core.MsoTriState.msoTrue Then
                             ConvertInShape(sh)
                         ElseIf sh.Type = 15 Then
                             ConvertInShape(sh)
@@ -91,7 +90,7 @@ Module Component
                             ' Reading HasDiagramNode can throw on some shapes; such shapes are
                             ' skipped.
                             Try
-                                If sh.HasDiagramNode = -1 Then
+                                If sh.HasDiagramNode = Microsoft.Office.Core.MsoTriState.msoTrue Then
                                     ConvertInShape(sh)
                                 End If
                             Catch ex As Exception
@@ -108,15 +107,15 @@ Module Component
                 For n As Integer = 1 To myPresent.Slides.Item(i).NotesPage.Shapes.Count
                     sh = myPresent.Slides.Item(i).NotesPage.Shapes.Item(n)
                     If sh.Type <> 7 Then
-                        If sh.HasTextFrame = -1 Then
+                        If sh.HasTextFrame = Microsoft.Office.Core.MsoTriState.msoTrue Then
                             ConvertInShape(sh)
-                        ElseIf sh.HasTable = -1 Then
+                        ElseIf sh.HasTable = Microsoft.Office.Core.MsoTriState.msoTrue Then
                             ConvertInShape(sh)
                         ElseIf sh.Type = 15 Then
                             ConvertInShape(sh)
                         Else
                             Try
-                                If sh.HasDiagramNode = -1 Then
+                                If sh.HasDiagramNode = Microsoft.Office.Core.MsoTriState.msoTrue Then
                                     ConvertInShape(sh)
                                 End If
                             Catch ex As Exception
@@ -131,7 +130,7 @@ Module Component
                 Next
 
                 ' / To update progress bar'
-                b = b + step1
+                b = b + progressStep
                 pForm.PBar.Value = Math.Round(b / 1)
                 System.Windows.Forms.Application.DoEvents()
 
@@ -161,15 +160,15 @@ Module Component
         If (pTextRange.Characters(pIndexFrom, 1).Text = vbCr Or pTextRange.Characters(pIndexFrom, 1).Text = vbTab) Then Return 1 'cariage return'
         Dim _to As Integer
         Dim _pFontName, _toFontName As String, _pFontColor As Integer
-        Dim _pFontBand(5) As Microsoft.Office.Core.MsoTriState
+        Dim _pFontStyles(5) As Microsoft.Office.Core.MsoTriState
 
         _pFontName = pTextRange.Characters(pIndexFrom, 1).Font.Name
         _pFontColor = pTextRange.Characters(pIndexFrom, 1).Font.Color.RGB
-        _pFontBand(0) = pTextRange.Characters(pIndexFrom, 1).Font.Bold
-        _pFontBand(1) = pTextRange.Characters(pIndexFrom, 1).Font.Italic
-        _pFontBand(2) = pTextRange.Characters(pIndexFrom, 1).Font.Underline
-        _pFontBand(3) = pTextRange.Characters(pIndexFrom, 1).Font.Superscript
-        _pFontBand(4) = pTextRange.Characters(pIndexFrom, 1).Font.Subscript
+        _pFontStyles(0) = pTextRange.Characters(pIndexFrom, 1).Font.Bold
+        _pFontStyles(1) = pTextRange.Characters(pIndexFrom, 1).Font.Italic
+        _pFontStyles(2) = pTextRange.Characters(pIndexFrom, 1).Font.Underline
+        _pFontStyles(3) = pTextRange.Characters(pIndexFrom, 1).Font.Superscript
+        _pFontStyles(4) = pTextRange.Characters(pIndexFrom, 1).Font.Subscript
         _to = pIndexFrom
 
         ' A run that starts on the last character is one character long.
@@ -183,7 +182,7 @@ Module Component
                         If .Text = vbCr Or .Text = vbTab Then Return _to - pIndexFrom ' cariage return'
                         If generateFontName(.Font.Name) <> _toFontName Then Return _to - pIndexFrom
                         If Left(.Font.Name, 5) <> "Limon" Then Return _to - pIndexFrom
-                        If .Font.Color.RGB <> _pFontColor Or .Font.Bold <> _pFontBand(0) Or .Font.Italic <> _pFontBand(1) Or .Font.Underline <> _pFontBand(2) Or .Font.Superscript <> _pFontBand(3) Or .Font.Subscript <> _pFontBand(4) Then Return _to - pIndexFrom
+                        If .Font.Color.RGB <> _pFontColor Or .Font.Bold <> _pFontStyles(0) Or .Font.Italic <> _pFontStyles(1) Or .Font.Underline <> _pFontStyles(2) Or .Font.Superscript <> _pFontStyles(3) Or .Font.Subscript <> _pFontStyles(4) Then Return _to - pIndexFrom
                     End With
                     System.Windows.Forms.Application.DoEvents()
                     If terminator Then Exit Function
@@ -196,7 +195,7 @@ Module Component
                         If .Text = vbCr Or .Text = vbTab Then Return _to - pIndexFrom ' cariage return'
                         If generateFontName(.Font.Name) <> _toFontName Then Return _to - pIndexFrom
                         If Left(.Font.Name, 3) <> "ABC" Then Return _to - pIndexFrom
-                        If .Font.Color.RGB <> _pFontColor Or .Font.Bold <> _pFontBand(0) Or .Font.Italic <> _pFontBand(1) Or .Font.Underline <> _pFontBand(2) Or .Font.Superscript <> _pFontBand(3) Or .Font.Subscript <> _pFontBand(4) Then Return _to - pIndexFrom
+                        If .Font.Color.RGB <> _pFontColor Or .Font.Bold <> _pFontStyles(0) Or .Font.Italic <> _pFontStyles(1) Or .Font.Underline <> _pFontStyles(2) Or .Font.Superscript <> _pFontStyles(3) Or .Font.Subscript <> _pFontStyles(4) Then Return _to - pIndexFrom
                     End With
                     System.Windows.Forms.Application.DoEvents()
                     If terminator Then Exit Function
@@ -209,7 +208,7 @@ Module Component
                         If .Text = vbCr Or .Text = vbTab Then Return _to - pIndexFrom ' cariage return'
                         If generateFontName(.Font.Name) <> _toFontName Then Return _to - pIndexFrom
                         If Left(.Font.Name, 4) <> Left(_pFontName, 4) Then Return _to - pIndexFrom
-                        If .Font.Color.RGB <> _pFontColor Or .Font.Bold <> _pFontBand(0) Or .Font.Italic <> _pFontBand(1) Or .Font.Underline <> _pFontBand(2) Or .Font.Superscript <> _pFontBand(3) Or .Font.Subscript <> _pFontBand(4) Then Return _to - pIndexFrom
+                        If .Font.Color.RGB <> _pFontColor Or .Font.Bold <> _pFontStyles(0) Or .Font.Italic <> _pFontStyles(1) Or .Font.Underline <> _pFontStyles(2) Or .Font.Superscript <> _pFontStyles(3) Or .Font.Subscript <> _pFontStyles(4) Then Return _to - pIndexFrom
                     End With
                     System.Windows.Forms.Application.DoEvents()
                     If terminator Then Exit Function
@@ -286,16 +285,16 @@ Module Component
     ''' <summary>
     ''' Scales the size of the first character of ptextrange for the standard font: 0.5 for Limo and
     ''' the APSA group, 0.6 for FK and ABC. Example: 24 pt Limon text becomes 12 pt, 20 pt ABC text
-    ''' becomes 12 pt. Also stores that font name in temp.
+    ''' becomes 12 pt. Also stores that font name in sizedFontName.
     ''' </summary>
     Public Function generatesize(ByVal ptextrange As PowerPoint.TextRange) As Single
         If terminator Then Exit Function
         Dim fontid As String, fontsize As Single
         fontid = Left(ptextrange.Characters(1, 1).Font.Name, 4)
         fontsize = ptextrange.Characters(1, 1).Font.Size
-        temp = ptextrange.Characters(1, 1).Font.Name
+        sizedFontName = ptextrange.Characters(1, 1).Font.Name
 
-        If temp = "FK1" Or temp = "FK2" Then
+        If sizedFontName = "FK1" Or sizedFontName = "FK2" Then
             Return fontsize * 0.6
         ElseIf fontid = "Limo" Then
             Return fontsize * 0.5
@@ -313,9 +312,9 @@ Module Component
         If terminator Then Return
         Dim i, n, a, b As Integer
         Dim _charrange As PowerPoint.TextRange
-        Dim _state As Boolean = False
+        Dim _converted As Boolean = False
         Dim range As PowerPoint.TextRange
-        Dim llength As Integer
+        Dim runLength As Integer
         Try
             If pshape.Type = 7 Then Return
             If pshape.Type = 15 Then   ' / Go through Face Tab' This is art of text'
@@ -336,9 +335,9 @@ Module Component
                 While a <= b
                     _charrange = pshape.TextFrame.TextRange.Characters(a, 1)
                     If ifKhmerfont(_charrange.Font.Name) Then
-                        _state = True
-                        llength = SLength(pshape.TextFrame.TextRange, a)
-                        range = pshape.TextFrame.TextRange.Characters(a, llength)
+                        _converted = True
+                        runLength = SLength(pshape.TextFrame.TextRange, a)
+                        range = pshape.TextFrame.TextRange.Characters(a, runLength)
                         ' ConvertStrToUni'
                         strFSNonUnicode.sentence = range.Text
                         ' The legacy font name is captured here because range shares its first
@@ -363,7 +362,7 @@ Module Component
                 End While
 
                 ' To set space with in for diagram'
-                If _state Then
+                If _converted Then
                     pshape.TextFrame.TextRange.ParagraphFormat.SpaceWithin = 1.5
                 End If
             ElseIf pshape.HasTable Then
@@ -375,9 +374,9 @@ Module Component
                         While a <= b
                             _charrange = pshape.Table.Cell(i, n).Shape.TextFrame.TextRange.Characters(a, 1)
                             If ifKhmerfont(_charrange.Font.Name) Then
-                                _state = True
-                                llength = SLength(pshape.Table.Cell(i, n).Shape.TextFrame.TextRange, a)
-                                range = pshape.Table.Cell(i, n).Shape.TextFrame.TextRange.Characters(a, llength)
+                                _converted = True
+                                runLength = SLength(pshape.Table.Cell(i, n).Shape.TextFrame.TextRange, a)
+                                range = pshape.Table.Cell(i, n).Shape.TextFrame.TextRange.Characters(a, runLength)
                                 strFSNonUnicode.sentence = range.Text
                                 strFSNonUnicode.fontName = _charrange.Font.Name
                                 strFSUnicode = ConvertToUnicode.toUnicode(strFSNonUnicode)
@@ -395,9 +394,9 @@ Module Component
                             If terminator Then Return
                         End While
                         ' / To set space with in for diagram'
-                        If _state Then
+                        If _converted Then
                             pshape.Table.Cell(i, n).Shape.TextFrame.TextRange.ParagraphFormat.SpaceWithin = 1.5
-                            _state = False
+                            _converted = False
                         End If
                     Next 'next collumn'
                 Next
@@ -416,9 +415,9 @@ Module Component
                                 While a <= b
                                     _charrange = pshape.Diagram.Nodes.Item(i).TextShape.TextFrame.TextRange.Characters(a, 1)
                                     If ifKhmerfont(_charrange.Font.Name) Then
-                                        _state = True
-                                        llength = SLength(pshape.Diagram.Nodes(i).TextShape.TextFrame.TextRange, a)
-                                        range = pshape.Diagram.Nodes(i).TextShape.TextFrame.TextRange.Characters(a, llength)
+                                        _converted = True
+                                        runLength = SLength(pshape.Diagram.Nodes(i).TextShape.TextFrame.TextRange, a)
+                                        range = pshape.Diagram.Nodes(i).TextShape.TextFrame.TextRange.Characters(a, runLength)
                                         ' ConvertStrToUni'
                                         strFSNonUnicode.sentence = range.Text
                                         strFSNonUnicode.fontName = _charrange.Font.Name
@@ -435,9 +434,9 @@ Module Component
                                     If terminator Then Return
                                 End While
                                 ' / To set space with in for diagram'
-                                If _state Then
+                                If _converted Then
                                     pshape.Diagram.Nodes.Item(i).TextShape.TextFrame.TextRange.ParagraphFormat.SpaceWithin = 1.5
-                                    _state = False
+                                    _converted = False
                                 End If
                             Next
                         Else
@@ -448,9 +447,9 @@ Module Component
                                 While a <= b
                                     _charrange = pshape.Diagram.Nodes.Item(i).Shape.TextFrame.TextRange.Characters(a, 1)
                                     If ifKhmerfont(_charrange.Font.Name) Then
-                                        _state = True
-                                        llength = SLength(pshape.Diagram.Nodes.Item(i).Shape.TextFrame.TextRange, a)
-                                        range = pshape.Diagram.Nodes.Item(i).Shape.TextFrame.TextRange.Characters(a, llength)
+                                        _converted = True
+                                        runLength = SLength(pshape.Diagram.Nodes.Item(i).Shape.TextFrame.TextRange, a)
+                                        range = pshape.Diagram.Nodes.Item(i).Shape.TextFrame.TextRange.Characters(a, runLength)
                                         ' ConvertStrToUni'
                                         strFSNonUnicode.sentence = range.Text
                                         strFSNonUnicode.fontName = _charrange.Font.Name
@@ -467,9 +466,9 @@ Module Component
                                     If terminator Then Return
                                 End While
                                 ' / To set space with in for diagram'
-                                If _state Then
+                                If _converted Then
                                     pshape.Diagram.Nodes.Item(i).Shape.TextFrame.TextRange.ParagraphFormat.SpaceWithin = 1.5
-                                    _state = False
+                                    _converted = False
                                 End If
                             Next
                         End If
@@ -493,25 +492,25 @@ Module Component
     Function ifKhmerfont(ByVal strfontname As String) As Boolean
         If terminator Then Exit Function
         Dim ShortString As String
-        Dim IFResult As Boolean = False
+        Dim isLegacyFont As Boolean = False
         Try
-            If strfontname = "FK1" Or strfontname = "FK2" Then IFResult = True : Exit Try
+            If strfontname = "FK1" Or strfontname = "FK2" Then isLegacyFont = True : Exit Try
             ShortString = strfontname.Substring(0, 4)
             If ShortString = "Limo" Or ShortString = "ABC-" Or ShortString = "Khek" Or ShortString = "APSA" Or ShortString = "Bhat" Or ShortString = "Shie" Or ShortString = "VORL" Or ShortString = "NORL" Then
-                IFResult = True
+                isLegacyFont = True
             Else
                 ' A name shorter than four characters, or than seven here, makes Substring throw;
                 ' the Catch turns that into False, so a name like "Arial" is treated as not
                 ' legacy.
                 ShortString = strfontname.Substring(0, 7)
                 If ShortString = "ABCTEXT" Or ShortString = "ABCHEAD" Or ShortString = "ABCFANC" Then
-                    IFResult = True
+                    isLegacyFont = True
                 End If
             End If
         Catch ex As Exception
             Return False
         End Try
-        Return IFResult
+        Return isLegacyFont
     End Function
 
 
