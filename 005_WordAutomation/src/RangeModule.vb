@@ -35,8 +35,8 @@ Module RangeModule
     ''' </summary>
     Public Function ConvertRange(ByRef sheet As Worksheet) As Integer
         Dim sAscW As String
-        Dim LastCellRowCount As Integer
-        Dim lengthEndIndex As Integer
+        Dim cellCount As Integer
+        Dim runLength As Integer
         
         Try
             Dim curCell As Range
@@ -60,11 +60,10 @@ Module RangeModule
 
                                 If Not IsNumeric(curCell.Value) Then
                                     Try
-                                        Dim charFrom As Integer = 1
 
                                         ' The count is read again on each pass, because a
                                         ' rewritten run can make the text longer or shorter.
-                                        i = charFrom
+                                        i = 1
                                         Do While i <= curCell.Characters.Count
                                             ' AscW gives the UTF-16 code as a number, here kept as
                                             ' text. Codes 1000 to 9999 have four digits and are
@@ -83,18 +82,18 @@ Module RangeModule
                                                     ' the target font, colour, bold, italic and
                                                     ' underline. It is at least 1. It can hold several
                                                     ' sizes, so the size is read from its first character.
-                                                    lengthEndIndex = SLength(curCell, i)
-                                                    arrconverted = getConvertedString(curCell.Characters(i, lengthEndIndex).Text, curCell.Characters(i, lengthEndIndex).Font.Name, curCell.Characters(i, 1).Font.Size)
+                                                    runLength = SLength(curCell, i)
+                                                    arrconverted = getConvertedString(curCell.Characters(i, runLength).Text, curCell.Characters(i, runLength).Font.Name, curCell.Characters(i, 1).Font.Size)
 
                                                     Try
                                                         ' A run that fails to write is ignored and the scan
                                                         ' goes on.
-                                                        writeToCells(curCell, arrconverted, i, lengthEndIndex)
+                                                        writeToCells(curCell, arrconverted, i, runLength)
                                                     Catch ex As Exception
 
                                                     End Try
                                                     ' Moves past the text just written. The converted
-                                                    ' length can differ from lengthEndIndex, so the old
+                                                    ' length can differ from runLength, so the old
                                                     ' length cannot be used. For example, a 5-character
                                                     ' run at i = 3 that becomes 4 characters gives i =
                                                     ' 6, and the loop goes on at 7.
@@ -113,22 +112,22 @@ Module RangeModule
                         ' not move the search forward.
                         curCell = sheet.Range(sheet.UsedRange.Address).FindNext(curCell)
                     End If
-                    LastCellRowCount = LastCellRowCount + 1
+                    cellCount = cellCount + 1
                     Form1.progBar.Value = Form1.progBar.Value + 1
                 Loop While Not curCell Is Nothing AndAlso curCell.Address <> firstAddress
                 arrconverted = Nothing
             End If
             ' Cells that Find skipped, such as blanks, are added in one step so the bar reaches
             ' UsedRange.Count. For example, 120 used cells with 45 visited gives diff 75.
-            Dim diff As Integer = sheet.UsedRange.Count - LastCellRowCount
+            Dim diff As Integer = sheet.UsedRange.Count - cellCount
             If diff > 0 Then
 
-                LastCellRowCount = sheet.UsedRange.Count
+                cellCount = sheet.UsedRange.Count
                 Form1.progBar.Value = Form1.progBar.Value + diff
 
             End If
             curCell = Nothing
-            ConvertRange = LastCellRowCount
+            ConvertRange = cellCount
         Catch ex As Exception
 
         End Try
@@ -173,8 +172,8 @@ Module RangeModule
                 r.Characters(i, arrconverted(0).Length).Font.Italic = True
             End If
 
-            ' 2 is xlUnderlineStyleSingle. Other underline styles are not written back.
-            If r.Characters(i, arrconverted(0).Length).Font.Underline = 2 Then
+            ' Other underline styles are not written back.
+            If r.Characters(i, arrconverted(0).Length).Font.Underline = XlUnderlineStyle.xlUnderlineStyleSingle Then
                 r.Characters(i, arrconverted(0).Length).Font.Underline = True
             End If
 
@@ -196,7 +195,7 @@ Module RangeModule
     Public Function GenerateFontName(ByVal parFontName As String) As String
         System.Windows.Forms.Application.DoEvents()
         Dim str As String
-        Dim newFont As String
+        Dim styleCode As String
         Try
             str = parFontName.Substring(0, 3)
 
@@ -204,19 +203,19 @@ Module RangeModule
                 Case "Lim"
                     ' For "Lim" names only the seventh character (index 6) decides the target. The
                     ' name must be at least 7 characters long.
-                    newFont = parFontName.Substring(6, 1)
-                    If newFont = "R" Or newFont = "F" Then
+                    styleCode = parFontName.Substring(6, 1)
+                    If styleCode = "R" Or styleCode = "F" Then
                         Return "Khmer Mool1"
-                    ElseIf newFont = "S" Then
+                    ElseIf styleCode = "S" Then
                         Return "Khmer Chrieng1"
                     End If
                 Case "ABC"
                     ' For "ABC" names characters 5 to 8 decide the target. The name must be at
                     ' least 8 characters long.
-                    newFont = parFontName.Substring(4, 4)
-                    If newFont = "FANC" Or newFont = "HEAD" Then
+                    styleCode = parFontName.Substring(4, 4)
+                    If styleCode = "FANC" Or styleCode = "HEAD" Then
                         Return "Khmer Mool1"
-                    ElseIf newFont = "TEXT" Then
+                    ElseIf styleCode = "TEXT" Then
                         Return "Khmer Chrieng1"
                     End If
                 Case "Khe"
@@ -298,7 +297,7 @@ Module RangeModule
         Dim charColor As Integer
         ' Only entries 0 to 2 are used.
         Dim charStyle(5) As Microsoft.Office.Core.MsoTriState
-        Dim nextFontName As String
+        Dim runFontName As String
         Dim currentFontName As String
         Dim returnValue As Integer
         Dim nextCharacters As Characters
@@ -326,7 +325,7 @@ Module RangeModule
                 Case "Lim"
                     Try
 
-                        nextFontName = GenerateFontName(nextCharacters.Font.Name)
+                        runFontName = GenerateFontName(nextCharacters.Font.Name)
                         i = i + 1
                         Do While i <= parText.Characters.Count
 
@@ -336,7 +335,7 @@ Module RangeModule
                             nextCharacters = parText.Characters(i, 1)
                             currentFontName = GenerateFontName(nextCharacters.Font.Name)
 
-                            If currentFontName <> nextFontName Then
+                            If currentFontName <> runFontName Then
                                 ' i is the first character outside the run, so i - parIndexFrom
                                 ' counts characters parIndexFrom to i-1.
                                 Return i - parIndexFrom
@@ -361,7 +360,7 @@ Module RangeModule
 
                 Case "ABC"
                     Try
-                        nextFontName = GenerateFontName(nextCharacters.Font.Name)
+                        runFontName = GenerateFontName(nextCharacters.Font.Name)
                         i = i + 1
                         Do While i <= parText.Characters.Count
                             System.Windows.Forms.Application.DoEvents()
@@ -369,7 +368,7 @@ Module RangeModule
                             nextCharacters = parText.Characters(i, 1)
                             currentFontName = GenerateFontName(nextCharacters.Font.Name)
 
-                            If currentFontName <> nextFontName Then
+                            If currentFontName <> runFontName Then
                                 Return i - parIndexFrom
                             Else
                                 If charColor <> nextCharacters.Font.Color Or charStyle(0) <> nextCharacters.Font.Bold Or charStyle(1) <> nextCharacters.Font.Italic Or charStyle(2) <> nextCharacters.Font.Underline Then
@@ -391,7 +390,7 @@ Module RangeModule
                 Case "Khe"
                     Try
 
-                        nextFontName = GenerateFontName(nextCharacters.Font.Name)
+                        runFontName = GenerateFontName(nextCharacters.Font.Name)
                         i = i + 1
                         Do While i <= parText.Characters.Count
 
@@ -400,7 +399,7 @@ Module RangeModule
                             nextCharacters = parText.Characters(i, 1)
                             currentFontName = GenerateFontName(nextCharacters.Font.Name)
 
-                            If currentFontName <> nextFontName Then
+                            If currentFontName <> runFontName Then
                                 Return i - parIndexFrom
                             Else
                                 If charColor <> nextCharacters.Font.Color Or charStyle(0) <> nextCharacters.Font.Bold Or charStyle(1) <> nextCharacters.Font.Italic Or charStyle(2) <> nextCharacters.Font.Underline Then
@@ -423,7 +422,7 @@ Module RangeModule
                 Case "FK1"
                     Try
 
-                        nextFontName = GenerateFontName(nextCharacters.Font.Name)
+                        runFontName = GenerateFontName(nextCharacters.Font.Name)
                         i = i + 1
                         Do While i <= parText.Characters.Count
 
@@ -432,7 +431,7 @@ Module RangeModule
                             nextCharacters = parText.Characters(i, 1)
                             currentFontName = GenerateFontName(nextCharacters.Font.Name)
 
-                            If currentFontName <> nextFontName Then
+                            If currentFontName <> runFontName Then
                                 Return i - parIndexFrom
                             Else
                                 If charColor <> nextCharacters.Font.Color Or charStyle(0) <> nextCharacters.Font.Bold Or charStyle(1) <> nextCharacters.Font.Italic Or charStyle(2) <> nextCharacters.Font.Underline Then
@@ -454,7 +453,7 @@ Module RangeModule
                 Case "FK2"
                     Try
 
-                        nextFontName = GenerateFontName(nextCharacters.Font.Name)
+                        runFontName = GenerateFontName(nextCharacters.Font.Name)
                         i = i + 1
                         Do While i <= parText.Characters.Count
 
@@ -463,7 +462,7 @@ Module RangeModule
                             nextCharacters = parText.Characters(i, 1)
                             currentFontName = GenerateFontName(nextCharacters.Font.Name)
 
-                            If currentFontName <> nextFontName Then
+                            If currentFontName <> runFontName Then
                                 Return i - parIndexFrom
                             Else
                                 If charColor <> nextCharacters.Font.Color Or charStyle(0) <> nextCharacters.Font.Bold Or charStyle(1) <> nextCharacters.Font.Italic Or charStyle(2) <> nextCharacters.Font.Underline Then
@@ -485,7 +484,7 @@ Module RangeModule
                 Case "Bha"
                     Try
 
-                        nextFontName = GenerateFontName(nextCharacters.Font.Name)
+                        runFontName = GenerateFontName(nextCharacters.Font.Name)
                         i = i + 1
                         Do While i <= parText.Characters.Count
 
@@ -494,7 +493,7 @@ Module RangeModule
                             nextCharacters = parText.Characters(i, 1)
                             currentFontName = GenerateFontName(nextCharacters.Font.Name)
 
-                            If currentFontName <> nextFontName Then
+                            If currentFontName <> runFontName Then
                                 Return i - parIndexFrom
                             Else
                                 If charColor <> nextCharacters.Font.Color Or charStyle(0) <> nextCharacters.Font.Bold Or charStyle(1) <> nextCharacters.Font.Italic Or charStyle(2) <> nextCharacters.Font.Underline Then
@@ -516,7 +515,7 @@ Module RangeModule
                 Case "Shi"
                     Try
 
-                        nextFontName = GenerateFontName(nextCharacters.Font.Name)
+                        runFontName = GenerateFontName(nextCharacters.Font.Name)
                         i = i + 1
                         Do While i <= parText.Characters.Count
 
@@ -526,7 +525,7 @@ Module RangeModule
                             nextCharacters = parText.Characters(i, 1)
                             currentFontName = GenerateFontName(nextCharacters.Font.Name)
 
-                            If currentFontName <> nextFontName Then
+                            If currentFontName <> runFontName Then
                                 Return i - parIndexFrom
                             Else
                                 If charColor <> nextCharacters.Font.Color Or charStyle(0) <> nextCharacters.Font.Bold Or charStyle(1) <> nextCharacters.Font.Italic Or charStyle(2) <> nextCharacters.Font.Underline Then
@@ -548,7 +547,7 @@ Module RangeModule
                 Case "APS"
                     Try
 
-                        nextFontName = GenerateFontName(nextCharacters.Font.Name)
+                        runFontName = GenerateFontName(nextCharacters.Font.Name)
                         i = i + 1
                         Do While i <= parText.Characters.Count
 
@@ -557,7 +556,7 @@ Module RangeModule
                             nextCharacters = parText.Characters(i, 1)
                             currentFontName = GenerateFontName(nextCharacters.Font.Name)
 
-                            If currentFontName <> nextFontName Then
+                            If currentFontName <> runFontName Then
                                 Return i - parIndexFrom
                             Else
                                 If charColor <> nextCharacters.Font.Color Or charStyle(0) <> nextCharacters.Font.Bold Or charStyle(1) <> nextCharacters.Font.Italic Or charStyle(2) <> nextCharacters.Font.Underline Then
@@ -579,7 +578,7 @@ Module RangeModule
                 Case "VOR"
                     Try
 
-                        nextFontName = GenerateFontName(nextCharacters.Font.Name)
+                        runFontName = GenerateFontName(nextCharacters.Font.Name)
                         i = i + 1
                         Do While i <= parText.Characters.Count
 
@@ -588,7 +587,7 @@ Module RangeModule
                             nextCharacters = parText.Characters(i, 1)
                             currentFontName = GenerateFontName(nextCharacters.Font.Name)
 
-                            If currentFontName <> nextFontName Then
+                            If currentFontName <> runFontName Then
                                 Return i - parIndexFrom
                             Else
                                 If charColor <> nextCharacters.Font.Color Or charStyle(0) <> nextCharacters.Font.Bold Or charStyle(1) <> nextCharacters.Font.Italic Or charStyle(2) <> nextCharacters.Font.Underline Then
@@ -610,7 +609,7 @@ Module RangeModule
                 Case "NOR"
                     Try
 
-                        nextFontName = GenerateFontName(nextCharacters.Font.Name)
+                        runFontName = GenerateFontName(nextCharacters.Font.Name)
                         i = i + 1
                         Do While i <= parText.Characters.Count
 
@@ -619,7 +618,7 @@ Module RangeModule
                             nextCharacters = parText.Characters(i, 1)
                             currentFontName = GenerateFontName(nextCharacters.Font.Name)
 
-                            If currentFontName <> nextFontName Then
+                            If currentFontName <> runFontName Then
                                 Return i - parIndexFrom
                             Else
                                 If charColor <> nextCharacters.Font.Color Or charStyle(0) <> nextCharacters.Font.Bold Or charStyle(1) <> nextCharacters.Font.Italic Or charStyle(2) <> nextCharacters.Font.Underline Then

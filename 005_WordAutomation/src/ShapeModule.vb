@@ -44,7 +44,7 @@ Module ShapeModule
         Try
             Dim count As Integer
             Dim sprocess As String
-            Dim dib, indexcolor As Integer
+            Dim sheetSteps, indexcolor As Integer
             Form1.progBar.Minimum = 0
             Form1.progBar.Value = 0
             ' One step per sheet-level shape and per used cell. Shapes inside charts are not
@@ -59,7 +59,7 @@ Module ShapeModule
                     ' conversion.
                     xlbook.Worksheets(indexsheet).Unprotect()
 
-                    dib = ConvertRange(xlbook.Worksheets(indexsheet))
+                    sheetSteps = ConvertRange(xlbook.Worksheets(indexsheet))
 
                     For Each xlshape In xlbook.Worksheets(indexsheet).shapes()
                         sprocess = xlshape.Name.ToString()
@@ -176,7 +176,7 @@ Module ShapeModule
                         End If
 
 
-                        dib = dib + 1
+                        sheetSteps = sheetSteps + 1
 
                         Form1.progBar.Value = Form1.progBar.Value + 1
 
@@ -191,11 +191,11 @@ Module ShapeModule
 
                     End If
 
-                    ' dib starts from ConvertRange's result and grows by one per shape. When both
+                    ' sheetSteps starts from ConvertRange's result and grows by one per shape. When both
                     ' are zero the bar still moves one step for this sheet.
-                    If dib = 0 Then
+                    If sheetSteps = 0 Then
 
-                        dib = dib + 1
+                        sheetSteps = sheetSteps + 1
                         Form1.progBar.Value = Form1.progBar.Value + 1
 
                     End If
