@@ -76,16 +76,11 @@ Namespace Microsoft.Office.Interop.Publisher
         Inherits StandIn.OneBased(Of Document)
     End Class
 
-    Public Interface _Document
-        ReadOnly Property FullName() As String
-    End Interface
-
     ''' <summary>
     ''' A document read from its XML file. The text of headers, footers, text boxes and cells is held
     ''' as formatted characters and written back into the XML by Save and SaveAs.
     ''' </summary>
     Public Class Document
-        Implements _Document
 
         Private ReadOnly app As Application
         Private ReadOnly root As XElement
@@ -124,7 +119,7 @@ Namespace Microsoft.Office.Interop.Publisher
             Return New TextRange(t.Span(1, t.Chars.Count))
         End Function
 
-        Public ReadOnly Property FullName() As String Implements _Document.FullName
+        Public ReadOnly Property FullName() As String
             Get
                 Return fileName
             End Get
@@ -261,7 +256,7 @@ Namespace Microsoft.Office.Interop.Publisher
         Public ReadOnly Property Type() As Integer
             Get
                 Select Case element.Name.LocalName
-                    Case "group" : Return 6
+                    Case "group" : Return MsoShapeType.msoGroup
                     Case "chart" : Return 7
                     Case "wordart" : Return 15
                     Case "table" : Return 2
@@ -272,7 +267,7 @@ Namespace Microsoft.Office.Interop.Publisher
 
         Public ReadOnly Property GroupItems() As GroupShapes
             Get
-                If Type <> 6 Then Throw New InvalidOperationException("The shape is not a group.")
+                If Type <> MsoShapeType.msoGroup Then Throw New InvalidOperationException("The shape is not a group.")
                 Return New GroupShapes(doc, element.Elements())
             End Get
         End Property

@@ -111,7 +111,7 @@ Public Class Automation
                     Exit Sub
                 Else
                     txtBrowse.Text = myPublisher.ActiveDocument.FullName()
-                    txtSaveAs.Text = txtBrowse.Text.ToString().ToString().Insert(txtBrowse.Text.ToString().LastIndexOf("."), "(Unicode)")
+                    txtSaveAs.Text = txtBrowse.Text.ToString().Insert(txtBrowse.Text.ToString().LastIndexOf("."), "(Unicode)")
                     myDocument = myPublisher.ActiveDocument
                     hasActiveDocument = True
                     hasActiveApplication = True

@@ -6,10 +6,10 @@ Imports System.Text.RegularExpressions
 
 Partial Public Module Component
 
-    Public Function CheckInInlines(ByVal jumpString As String) As Boolean
+    Public Function CheckInInlines(ByVal rtfText As String) As Boolean
         Dim myPattern As String
         myPattern = "\\pict\\picbmp\\picw\\pich"
-        Return Regex.IsMatch(jumpString, myPattern)
+        Return Regex.IsMatch(rtfText, myPattern)
     End Function
 
 End Module

@@ -27,7 +27,7 @@ Partial Module Component
     Public Function GetIndexOf(ByVal pDocName As String) As Integer
         Try
             For i As Integer = 1 To myPublisher.Documents.Count
-                If pDocName = DirectCast(myPublisher.Documents.Item(i), _Document).FullName Then
+                If pDocName = myPublisher.Documents.Item(i).FullName Then
                     Return i
                 End If
             Next
@@ -41,7 +41,7 @@ Partial Module Component
     Public Function ExistsDocument(ByVal pDocName As String) As Boolean
         Try
             For i As Integer = 1 To myPublisher.Documents.Count
-                If pDocName = DirectCast(myPublisher.Documents.Item(i), _Document).FullName.ToString Then
+                If pDocName = myPublisher.Documents.Item(i).FullName Then
                     Return True
                 End If
             Next
@@ -61,18 +61,18 @@ Partial Module Component
         Dim fLength As Integer ' Font Length
         Dim fStart As Integer
         Dim fChars As Integer
-        Dim pstep As Long
+        Dim progressStep As Long
 
         Dim objTemp As TextRange
-        Dim objDocument As Page
+        Dim objPage As Page
         Dim objMaster As Page
-        Dim ocject As Object
+        Dim groupItems As Object
         Dim objShape As Shape
 
-        pstep = 0
-        pstep += myDocument.Pages.Count
+        progressStep = 0
+        progressStep += myDocument.Pages.Count
         ' Progress steps out of 1000. For example, 4 pages give 250, and 3 pages give 333.
-        pstep = 1000 / pstep
+        progressStep = 1000 / progressStep
 
         Try
             Dim myMasterPages As MasterPages
@@ -155,15 +155,15 @@ Partial Module Component
             Next iMaster
 
             For i As Integer = 1 To myDocument.Pages.Count
-                objDocument = myDocument.Pages(i)
-                For k As Long = 1 To objDocument.Shapes.Count
+                objPage = myDocument.Pages(i)
+                For k As Long = 1 To objPage.Shapes.Count
                     ' Type 6 is a group, whose items are converted recursively instead of as one
                     ' shape.
-                    If objDocument.Shapes.Item(k).Type = 6 Then ' Group
-                        ocject = objDocument.Shapes.Item(k).GroupItems
-                        ConvertRecus(ocject)
+                    If objPage.Shapes.Item(k).Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then ' Group
+                        groupItems = objPage.Shapes.Item(k).GroupItems
+                        ConvertRecus(groupItems)
                     Else
-                        objShape = objDocument.Shapes.Item(k)
+                        objShape = objPage.Shapes.Item(k)
                         ConvertInShape(objShape)
                     End If
                     ' DoEvents lets a stop request reach Terminate between shapes.
@@ -201,10 +201,10 @@ Partial Module Component
             If Terminate Then Exit Sub
             Dim i As Integer
             For i = 1 To parGroup.Count
-                If parGroup.Item(i).Type = 6 Then
-                    Dim ocject As Object
-                    ocject = parGroup.Item(i).GroupItems
-                    ConvertRecus(ocject)
+                If parGroup.Item(i).Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
+                    Dim groupItems As Object
+                    groupItems = parGroup.Item(i).GroupItems
+                    ConvertRecus(groupItems)
                 Else
                     Dim objShape As Shape
                     objShape = parGroup.Item(i)
@@ -471,21 +471,21 @@ Partial Module Component
                 ' Decided by the seventh character, so a Limo name needs at least seven
                 ' characters. For example, "Limon S1" has 'S' at index 6 and maps to Khmer
                 ' Chrieng1.
-                Dim itemp As String = pfontname.Substring(6, 1).ToUpper()
+                Dim styleCode As String = pfontname.Substring(6, 1).ToUpper()
 
-                If itemp = "F" OrElse itemp = "R" Then  '== additional fonts of Limon
+                If styleCode = "F" OrElse styleCode = "R" Then  '== additional fonts of Limon
                     Return "Khmer Mool1"
-                ElseIf itemp = "S" Then
+                ElseIf styleCode = "S" Then
                     Return "Khmer Chrieng1"
                 End If
 
             ElseIf fontNameTemp = "ABC-" Then '== ABCFancy, ABCHead, ABCText
                 ' The four characters after "ABC-" pick the target. For example, "ABC-TEXT..."
                 ' maps to Khmer Chrieng1.
-                Dim itemp As String = pfontname.Substring(4, 4).ToUpper()
-                If itemp = "FANC" OrElse itemp = "HEAD" Then
+                Dim styleCode As String = pfontname.Substring(4, 4).ToUpper()
+                If styleCode = "FANC" OrElse styleCode = "HEAD" Then
                     Return "Khmer Mool1"
-                ElseIf itemp = "TEXT" Then
+                ElseIf styleCode = "TEXT" Then
                     Return "Khmer Chrieng1"
                 End If
 
@@ -536,12 +536,12 @@ Partial Module Component
         If fFontName = "FK1" OrElse fFontName = "FK2" Then
             Return parText.Characters(1, 1).Font.Size * 0.6
         Else
-            Dim Itemp As String = Left(parText.Characters(1, 1).Font.Name, 4)
-            If Itemp = "Limo" Then '== Limon, Limont
+            Dim familyPrefix As String = Left(parText.Characters(1, 1).Font.Name, 4)
+            If familyPrefix = "Limo" Then '== Limon, Limont
                 Return parText.Characters(1, 1).Font.Size * 0.5
-            ElseIf Itemp = "ABC-" OrElse Itemp = "ABCH" OrElse Itemp = "ABCF" OrElse Itemp = "ABCT" Then
+            ElseIf familyPrefix = "ABC-" OrElse familyPrefix = "ABCH" OrElse familyPrefix = "ABCF" OrElse familyPrefix = "ABCT" Then
                 Return parText.Characters(1, 1).Font.Size * 0.6
-            ElseIf Itemp = "Khek" Then
+            ElseIf familyPrefix = "Khek" Then
                 Return parText.Characters(1, 1).Font.Size
             Else
                 Return parText.Characters(1, 1).Font.Size

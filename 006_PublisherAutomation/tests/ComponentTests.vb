@@ -40,12 +40,12 @@ Public Class ComponentTests
 
         Assert.Equal("The process has been successfully completed.", said)
         Dim root As XElement = XElement.Load(copy)
-        Dim goh As String = ChrW(&H1782) & ChrW(&H17C4)
+        Dim converted As String = ChrW(&H1782) & ChrW(&H17C4)
         ' The master header, the text box, the text box in the nested group and the table cell.
         Dim runs = From e In root.Descendants() Where {"header", "textbox", "cell"}.Contains(e.Name.LocalName)
                    Select r = e.Element("run") Select r.Value & "|" & r.Attribute("font").Value & "|" & r.Attribute("size").Value
-        Assert.Equal(Enumerable.Repeat(goh & "|Khmer Chrieng1|10", 4), runs)
-        Assert.Equal({goh, "Khmer Chrieng1"}, {root.Element("page").Element("wordart").Value, root.Element("page").Element("wordart").Attribute("font").Value})
+        Assert.Equal(Enumerable.Repeat(converted & "|Khmer Chrieng1|10", 4), runs)
+        Assert.Equal({converted, "Khmer Chrieng1"}, {root.Element("page").Element("wordart").Value, root.Element("page").Element("wordart").Attribute("font").Value})
     End Sub
 
     <Theory>
