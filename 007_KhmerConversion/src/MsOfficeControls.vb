@@ -40,12 +40,12 @@ Public Class MsOfficeControls
 
 	Public Function AddMenu(ByVal AfterMenu As String, ByVal ctlname As String) As CommandBarPopup
 		Dim MsCtrlPop As CommandBarPopup
-		Dim nex As Integer
+		Dim AfterMenuIndex As Integer
 
 		' The popup is inserted at the index of AfterMenu, so it takes that menu's place and the
 		' named menu moves one position right.
-		nex = ObjApp.CommandBars("Menu Bar").Controls(AfterMenu).Index
-		MsCtrlPop = ObjApp.CommandBars("Menu Bar").Controls.Add(Microsoft.Office.Core.MsoControlType.msoControlPopup, , , nex, True)
+		AfterMenuIndex = ObjApp.CommandBars("Menu Bar").Controls(AfterMenu).Index
+		MsCtrlPop = ObjApp.CommandBars("Menu Bar").Controls.Add(Microsoft.Office.Core.MsoControlType.msoControlPopup, , , AfterMenuIndex, True)
 		MsCtrlPop.Caption = ctlname
 		MsCtrlPop.Visible = True
 		MsCtrlPop.Tag = MsCtrlPop.Caption
@@ -101,9 +101,9 @@ Public Class MsOfficeControls
 	Public Function AddButtonInToolBar(ByVal BasicToolBarName As String, ByVal btnname As String) As CommandBarButton
 		Dim tmp As CommandBarButton
 
-		' The value 1 is msoControlButton. The last argument makes the control temporary, so
+		' The last argument makes the control temporary, so
 		' Office does not keep it after the host closes.
-		tmp = ObjApp.CommandBars(BasicToolBarName).Controls.Add(1, , , , True)
+		tmp = ObjApp.CommandBars(BasicToolBarName).Controls.Add(MsoControlType.msoControlButton, , , , True)
 		tmp.Caption = btnname
 		tmp.Tag = tmp.Caption
 		tmp.Style = MsoButtonStyle.msoButtonCaption
@@ -114,7 +114,7 @@ Public Class MsOfficeControls
 	Public Function AddButtonInToolBar(ByVal BasicToolBarName As String, ByVal btnname As String, ByVal Action As String) As CommandBarButton
 		Dim tmp As CommandBarButton
 
-		tmp = ObjApp.CommandBars(BasicToolBarName).Controls.Add(1, , , , True)
+		tmp = ObjApp.CommandBars(BasicToolBarName).Controls.Add(MsoControlType.msoControlButton, , , , True)
 		tmp.Caption = btnname
 		tmp.Tag = tmp.Caption
 		tmp.Style = MsoButtonStyle.msoButtonCaption
@@ -139,8 +139,8 @@ Public Class MsOfficeControls
 	''' <summary>
 	''' Accepts any Office host object, not only Word.
 	''' </summary>
-	Sub New(ByVal SetWordObject As Object)
-		ObjApp = SetWordObject
+	Sub New(ByVal ApplicationObject As Object)
+		ObjApp = ApplicationObject
 	End Sub
 	Sub New()
 	End Sub
