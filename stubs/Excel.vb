@@ -379,7 +379,7 @@ Namespace Excel
         ''' <summary>Goes on from After with the settings of the sheet's last Find.</summary>
         Public Function FindNext(Optional ByVal After As Object = Nothing) As Range
             Dim fromColumn As Integer = c1, fromRow As Integer = r1
-            If After IsNot Nothing Then Cell.Parse(CStr(CType(After, Range).Address.Split(":"c)(0)), fromColumn, fromRow)
+            If After IsNot Nothing Then Cell.Parse(CType(After, Range).Address.Split(":"c)(0), fromColumn, fromRow)
             Dim from As Long = Place(fromColumn, fromRow)
             Dim hits As List(Of Cell) = sheet.Cells.Where(Function(c) c.Column >= c1 AndAlso c.Column <= c2 AndAlso c.Row >= r1 AndAlso c.Row <= r2 AndAlso Matches(c.Shown)).OrderBy(Function(c) Place(c.Column, c.Row)).ToList()
             If hits.Count = 0 Then Return Nothing

@@ -120,9 +120,9 @@ Namespace PowerPoint
             End Get
         End Property
 
-        Public ReadOnly Property SlideMaster() As SlideMaster
+        Public ReadOnly Property SlideMaster() As Master
             Get
-                Return New SlideMaster(Me, root.Element("master"))
+                Return New Master(Me, root.Element("master"))
             End Get
         End Property
 
@@ -166,14 +166,14 @@ Namespace PowerPoint
             End Get
         End Property
 
-        Public ReadOnly Property NotesPage() As NotesPage
+        Public ReadOnly Property NotesPage() As SlideRange
             Get
-                Return New NotesPage(doc, element.Element("notes"))
+                Return New SlideRange(doc, element.Element("notes"))
             End Get
         End Property
     End Class
 
-    Public Class NotesPage
+    Public Class SlideRange
         Private ReadOnly list As Shapes
 
         Friend Sub New(ByVal doc As Presentation, ByVal element As XElement)
@@ -187,7 +187,7 @@ Namespace PowerPoint
         End Property
     End Class
 
-    Public Class SlideMaster
+    Public Class Master
         Private ReadOnly list As Shapes
 
         Friend Sub New(ByVal doc As Presentation, ByVal element As XElement)
