@@ -188,17 +188,11 @@ Namespace PowerPoint
     End Class
 
     Public Class Master
-        Private ReadOnly list As Shapes
+        Inherits SlideRange
 
         Friend Sub New(ByVal doc As Presentation, ByVal element As XElement)
-            list = New Shapes(doc, element)
+            MyBase.New(doc, element)
         End Sub
-
-        Public ReadOnly Property Shapes() As Shapes
-            Get
-                Return list
-            End Get
-        End Property
     End Class
 
     ''' <summary>The &lt;shape&gt; children of an element (none when the element is missing).</summary>
